@@ -1,0 +1,239 @@
+Public Class Dialog_SetValue
+
+    Private isnotFirst As Boolean
+    Dim M As Short, P As Short
+    Private mMax, mMin As Integer
+    Private Unitage As Single
+    Private newVal As Integer
+
+    Private Function GetShowStr(ByVal gg As Short, ByVal ii As Short, ByVal vVal As String) As String
+        Dim tt As String = ""
+        Dim vvv As Single
+        Dim iii As Integer
+        Dim jjj As Integer
+        Select Case CurrentDrive.Para(M, P).Style
+            '0:DEC; 1:Hex; 2:BIN
+            Case 0
+                vvv = Val(vVal)
+                ' Exponent sets the number of decimals. For example, with 100, an input of 12.3 is
+                ' shown as "12.30".
+                Select Case CurrentDrive.Para(M, P).Exponent
+                    Case 1
+                        tt = Format(vvv, "####0")
+                    Case 10
+                        tt = Format(vvv, "####0.0")
+                    Case 100
+                        tt = Format(vvv, "####0.00")
+                    Case 1000
+                        tt = Format(vvv, "####0.000")
+                    Case 10000
+                        tt = Format(vvv, "####0.0000")
+                    Case Else
+                        tt = vVal
+                End Select
+            Case 1
+                ' The trailing "&" makes Val parse the text as a Long hex literal, so "ff" gives
+                ' 255.
+                iii = Val("&H" & vVal & "&")
+                ' The hex width follows the length of the default string. With default "00FF", the
+                ' input "a" becomes "000A". Other lengths return "".
+                Select Case Len(CurrentDrive.Para(M, P).DefaultValue)
+                    Case 1
+                        tt = UCase(iii.ToString("X1"))
+                    Case 2
+                        tt = UCase(iii.ToString("X2"))
+                    Case 3
+                        tt = UCase(iii.ToString("X3"))
+                    Case 4
+                        tt = UCase(iii.ToString("X4"))
+                End Select
+            Case 2
+                jjj = Val(vVal)
+                ' The default's zero pattern sets the padding. With default "000", the input "5"
+                ' becomes "005".
+                Select Case CurrentDrive.Para(M, P).DefaultValue
+                    Case "0"
+                        tt = Format(jjj, "0")
+                    Case "00"
+                        tt = Format(jjj, "00")
+                    Case "000"
+                        tt = Format(jjj, "000")
+                    Case "0000"
+                        tt = Format(jjj, "0000")
+                    Case "00000"
+                        tt = Format(jjj, "00000")
+                    Case Else
+                        tt = vVal
+                End Select
+            Case Else
+                tt = ""
+        End Select
+        Return (tt)
+    End Function
+
+    Private Sub Dialog_SetValue_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        isnotFirst = False
+        If IsOffline Then
+            Me.TextBox_CurrentValue.ReadOnly = True
+            Me.OK_Button.Enabled = False
+        Else
+            Me.TextBox_CurrentValue.ReadOnly = False
+            Me.OK_Button.Enabled = True
+        End If
+
+    End Sub
+
+    Private Sub Dialog_SetValue_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+
+        ' Activated fires every time the dialog regains focus, so this guard limits the setup
+        ' below to the first activation. Load resets the flag.
+        If isnotFirst Then Exit Sub
+        isnotFirst = True
+        '传递过来的参数反算成组、序值
+        Dim gg, ii As Short
+        Dim tempMem As Integer
+        Dim sTemp As String
+        ' This assumes the main list has a focused parameter row when the dialog opens.
+        sTemp = Trim(Form_Main.ListView_Parameters.FocusedItem.Text)
+        DropGroupIndex(sTemp, M, P)
+        GroupBox_SetValue.Text = CurrentDrive.Para(M, P).ParaName
+        Label_Desc.Text = CurrentDrive.Para(M, P).Desc
+        TextBox_CurrentValue.Text = CurrentDrive.Para(M, P).MemoryValue
+        TextBox_DefaultValue.Text = CurrentDrive.Para(M, P).DefaultValue
+        Label_Common.Text = CurrentDrive.Para(M, P).Common & vbCrLf & vbCrLf
+        ' The box is checked when writes are not RAM-only. OK copies its state back to WriteToRAM.
+        CheckBox_EEPROM.Checked = WriteToRAM = False
+
+        If IsOffline Then
+            Me.Text = "View Parameter Detail Information in 【Offline】state"
+            TextBox_CurrentValue.ReadOnly = True
+            OK_Button.Enabled = False
+        Else
+            OK_Button.Enabled = True
+            If CurrentDrive.Para(M, P).CanWrite = 2 Then    '2:PrtRW
+                Me.Text = "Read-Only"
+                TextBox_CurrentValue.ReadOnly = True
+            ElseIf CurrentDrive.Para(M, P).CanWrite = 1 And CurrentDrive.isRunning Then '1:RW
+                TextBox_CurrentValue.ReadOnly = True
+                Me.Text = "No editor when running"
+            Else
+                Me.Text = "Edit Parameter【Online】"
+                TextBox_CurrentValue.ReadOnly = False
+                TextBox_CurrentValue.Focus()
+                TextBox_CurrentValue.SelectAll()
+            End If
+        End If
+
+        '绘制范围和默认值
+        If Left(Trim(CurrentDrive.Para(M, P).Min), 1) = "P" Then
+            DropGroupIndex(Trim(CurrentDrive.Para(M, P).Min), gg, ii)
+            ' Only values up to 65535 are shown. Anything larger is treated as a failed read, as
+            ' the error check after the write does, and leaves the box unchanged.
+            tempMem = ReadDriveFunc(CurrentDrive.Address, gg + 240, (ii))
+            If tempMem <= 65535 Then
+                TextBox_Min.Text = GenValue(gg, ii, tempMem)
+            End If
+        Else
+            TextBox_Min.Text = CurrentDrive.Para(M, P).Min
+        End If
+        If Left(Trim(CurrentDrive.Para(M, P).Max), 1) = "P" Then
+            DropGroupIndex(Trim(CurrentDrive.Para(M, P).Max), gg, ii)
+            tempMem = ReadDriveFunc(CurrentDrive.Address, gg + 240, (ii))
+            If tempMem <= 65535 Then
+                TextBox_Max.Text = GenValue(gg, ii, tempMem)
+            End If
+        Else '特殊情况的处理
+            ' Parameters 6-08 and 6-09 share a total of 1000, so each one's maximum is 1000 minus
+            ' the other. For example, if the other reads 300, the maximum is 700.
+            If M = 6 And P = 8 Then
+                tempMem = ReadDriveFunc(CurrentDrive.Address, 246, 9)
+                If tempMem <= 65535 Then
+                    TextBox_Max.Text = GenValue(6, 8, 1000 - tempMem)
+                End If
+            ElseIf M = 6 And P = 9 Then
+                tempMem = ReadDriveFunc(CurrentDrive.Address, 246, 8)
+                If tempMem <= 65535 Then
+                    TextBox_Max.Text = GenValue(6, 8, 1000 - tempMem)
+                End If
+            Else
+                TextBox_Max.Text = CurrentDrive.Para(M, P).Max
+            End If
+        End If
+
+    End Sub
+
+    Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        Dim aCharge As String, wValue As String
+        Dim k As Short, err As Integer
+
+        Select Case CurrentDrive.Para(M, P).Style
+            '0:DEC; 1:Hex; 2:BIN
+            Case 0
+                For k = 1 To Len(Me.TextBox_CurrentValue.Text)
+                    aCharge = Mid(Me.TextBox_CurrentValue.Text, k, 1)
+                    If ((Asc(aCharge) > 57 Or Asc(aCharge) < 48) And aCharge <> "." And aCharge <> "-") Then
+                        MessageBox.Show("You should enter point,minus or arabic numerals 0～9!", "Invalid Character", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                        TextBox_CurrentValue.Focus()
+                        TextBox_CurrentValue.SelectAll()
+                        Exit Sub
+                    End If
+                Next
+            Case 1
+                For k = 1 To Len(TextBox_CurrentValue.Text)
+                    aCharge = Mid(TextBox_CurrentValue.Text, k, 1)
+                    If Not ((Asc(aCharge) <= 57 And Asc(aCharge) >= 48) Or (Asc(aCharge) <= 70 And Asc(aCharge) >= 65) Or (Asc(aCharge) <= 102 And Asc(aCharge) >= 97)) Then
+                        MessageBox.Show("You should enter arabic numerals 0～9, capital A～F or lowercase a～f!", "Invalid Character", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                        TextBox_CurrentValue.Focus()
+                        TextBox_CurrentValue.SelectAll()
+                        Exit Sub
+                    End If
+                Next
+            Case 2
+                For k = 1 To Len(Me.TextBox_CurrentValue.Text)
+                    aCharge = Mid(Me.TextBox_CurrentValue.Text, k, 1)
+                    If (Asc(aCharge) > 57 Or Asc(aCharge) < 48) Then
+                        MessageBox.Show("You should enter arabic numerals 0～9!", "Invalid Character", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                        TextBox_CurrentValue.Focus()
+                        TextBox_CurrentValue.SelectAll()
+                        Exit Sub
+                    End If
+                Next
+        End Select
+        newVal = Val(Trim(Me.TextBox_CurrentValue.Text))
+        mMax = Val(Trim(Me.TextBox_Max.Text))
+        mMin = Val(Trim(Me.TextBox_Min.Text))
+        ' Empty text is excluded here, so it passes to the write step, which then skips writing.
+        If (newVal > mMax Or newVal < mMin) AndAlso Trim(TextBox_CurrentValue.Text) <> "" Then
+            MessageBox.Show("Value entered is outside the range for this parameter." & vbCrLf & "Please try again!", "Value Outside Range", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+            Me.TextBox_CurrentValue.Focus()
+            Me.TextBox_CurrentValue.SelectAll()
+            Exit Sub
+        End If
+        wValue = GetShowStr(M, P, Trim(TextBox_CurrentValue.Text))
+        ' Read-only parameters are never written, but the dialog still closes with OK.
+        If CurrentDrive.Para(M, P).CanWrite <> 2 Then
+            If TextBox_CurrentValue.Text <> "" Then
+                ' The EEPROM choice is stored before the write, so WriteFuncToINV sees the current
+                ' setting.
+                WriteToRAM = (CheckBox_EEPROM.Checked = False)
+                ' The list row shows the formatted value before the write is attempted, whatever
+                ' the result of the write.
+                Form_Main.ListView_Parameters.FocusedItem.SubItems(2).Text = wValue
+                Form_Main.ListView_Parameters.FocusedItem.Tag = wValue    'FocusedRow
+                err = WriteFuncToINV(CurrentDrive, M, P, wValue)
+                ' A result above 16 bits is an error code, and it is passed to InfoTip.
+                If err > &HFFFF& Then InfoTip(err)
+            End If
+        End If
+        Me.DialogResult = DialogResult.OK
+        Me.Close()
+    End Sub
+
+    Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
+        Me.DialogResult = DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+
+End Class
