@@ -126,7 +126,7 @@ Public Class Dialog_SetValue
         End If
 
         '绘制范围和默认值
-        If Left(Trim(CurrentDrive.Para(M, P).Min), 1) = "P" Then
+        If Microsoft.VisualBasic.Left(Trim(CurrentDrive.Para(M, P).Min), 1) = "P" Then
             DropGroupIndex(Trim(CurrentDrive.Para(M, P).Min), gg, ii)
             ' Only values up to 65535 are shown. Anything larger is treated as a failed read, as
             ' the error check after the write does, and leaves the box unchanged.
@@ -137,7 +137,7 @@ Public Class Dialog_SetValue
         Else
             TextBox_Min.Text = CurrentDrive.Para(M, P).Min
         End If
-        If Left(Trim(CurrentDrive.Para(M, P).Max), 1) = "P" Then
+        If Microsoft.VisualBasic.Left(Trim(CurrentDrive.Para(M, P).Max), 1) = "P" Then
             DropGroupIndex(Trim(CurrentDrive.Para(M, P).Max), gg, ii)
             tempMem = ReadDriveFunc(CurrentDrive.Address, gg + 240, (ii))
             If tempMem <= 65535 Then
