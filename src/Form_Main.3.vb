@@ -393,9 +393,9 @@ L1:
                     ToolStripStatusLabel_CurrentDrive.Text = "【000】Inverter0:Disconnected"
                 End If
             Case "Upload Parameters From Inverter"
-
+                ToolStripButton_Upload_Click(ToolStripButton_Upload, New System.EventArgs)
             Case "Download Parameters To Inverter"
-
+                ToolStripButton_Download_Click(ToolStripButton_Download, New System.EventArgs)
             Case "Refresh This Function Group"
                 ' This reuses the double-click handler with a synthetic left double-click on the
                 ' node selected by the right-click. Its level check still applies.

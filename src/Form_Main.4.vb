@@ -233,7 +233,7 @@ Partial Public Class Form_Main
                     ParaList(i) = ListView_Parameters.Items.Item(i)
                 Next
                 ListView_Parameters.BeginUpdate()
-                For Each lvtem As ListViewItem In ListView_Parameters.Items
+                For Each lvtem As ListViewItem In New ArrayList(ListView_Parameters.Items)
                     Select Case lvtem.BackColor
                         ' Only rows with plain white background are hidden. Rows colored as
                         ' differing stay.
@@ -330,7 +330,7 @@ Partial Public Class Form_Main
         Timer_ReadStatus.Enabled = OldStatus
     End Sub
 
-    Private Sub ComboBox_MonitorDrive1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_MonitorDrive1.TextChanged
+    Private Sub ComboBox_MonitorDrive1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_MonitorDrive1.TextChanged, ComboBox_MonitorDrive1.SelectedIndexChanged
         ' Index 0 blanks the values but keeps the rows, and points the flash at Drive(0).
         If Me.ComboBox_MonitorDrive1.SelectedIndex = 0 Then
             Dim i As Short

@@ -99,4 +99,29 @@ Module Module_Parameter
         Return RtrnCode
     End Function
 
+    ''' <summary>
+    ''' The names of the parameters a table holds, group by group, as "P0-00".
+    ''' </summary>
+    Public Function ParameterNames(ByVal Paras(,) As Parameter) As List(Of String)
+        Dim Names As New List(Of String)
+        For Each Para As Parameter In Paras
+            If Para.Desc <> "" Then Names.Add(Para.ParaName)
+        Next
+        Return Names
+    End Function
+
+    ''' <summary>
+    ''' Writes a parameter file (*.KE300): the model code, then "P0-00=value" for each parameter,
+    ''' with the value as the lists show it.
+    ''' </summary>
+    Public Sub SaveParameterFile(ByVal FileName As String, ByVal INV As DriveType)
+        Dim Lines As New List(Of String), Group As Short, Index As Short
+        Lines.Add(INV.Type)
+        For Each Name As String In ParameterNames(INV.Para)
+            DropGroupIndex(Name, Group, Index)
+            Lines.Add(Name & "=" & INV.Para(Group, Index).MemoryValue)
+        Next
+        IO.File.WriteAllLines(FileName, Lines.ToArray())
+    End Sub
+
 End Module

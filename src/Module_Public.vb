@@ -97,6 +97,17 @@ Module Module_Public
         Loop
     End Sub
 
+    ''' <summary>
+    ''' Fills a drop-down list with the connected inverters, as the drive tree holds them.
+    ''' </summary>
+    Public Sub ListConnectedDrives(ByVal Box As ComboBox)
+        Box.Items.Clear()
+        For Each DriveNode As TreeNode In Form_Main.TreeView_DriveList.Nodes(0).Nodes
+            Box.Items.Add(CType(DriveNode.Tag, DriveType).Desc)
+        Next
+        If Box.Items.Count > 0 Then Box.SelectedIndex = 0
+    End Sub
+
 #Region "Drive link"
     ' Return codes above the 16-bit range.
     Private Const RTN_NoValue As Integer = &H10000      'A reply with no value: exception, bad frame or CRC
@@ -155,7 +166,7 @@ Module Module_Public
 
     ''' <summary>
     ''' Sends one request frame and checks the reply for address, function and CRC. Address 0 is
-    ''' broadcast: nothing is awaited and the value sent is returned.
+    ''' broadcast: nothing is awaited, a write counts as done and returns the value sent.
     ''' </summary>
     Private Function Transfer(ByVal Address As Short, ByVal FuncCode As Byte, ByVal Register As Integer, ByVal Value As Integer) As Integer
         Dim Port As SerialPort = Form_Main.SerialPort
@@ -168,7 +179,7 @@ Module Module_Public
         Frame(7) = CByte(CRC >> 8)
         Port.DiscardInBuffer()
         Port.Write(Frame, 0, Frame.Length)
-        If Address = 0 Then Return Value
+        If Address = 0 Then Return If(FuncCode = 6, Value, RTN_NoReply)
 
         ' An exception reply is 5 bytes long; a read reply 7 and a write echo 8.
         Dim Reply(7) As Byte, Count As Integer, Length As Integer = 5

@@ -1,0 +1,78 @@
+''' <summary>
+''' Chooses which status items of the monitored drive Form_Main.ListView_RunStatus lists, and how
+''' often they are read (StatusFlashSpeed, numbered as in Timer_ReadStatus_Tick).
+''' </summary>
+Public Class Dialog_MonitorSet
+
+    ' The Status slot index of each entry in CheckedListBox_Status, in list order.
+    Private ItemSlot(39) As Short
+
+    ''' <summary>
+    ''' True when a drive is being monitored and its status table is loaded.
+    ''' </summary>
+    Private Function HasMonitoredDrive() As Boolean
+        Return MonitorAddress1 > 0 AndAlso MonitorAddress1 <= UBound(Drive) AndAlso Drive(MonitorAddress1).Status IsNot Nothing
+    End Function
+
+    Private Sub Dialog_MonitorSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim i As Short
+
+        ComboBox_Rate.SelectedIndex = Math.Max(0, Math.Min(ComboBox_Rate.Items.Count - 1, CInt(StatusFlashSpeed)))
+
+        CheckedListBox_Status.Items.Clear()
+        If Not HasMonitoredDrive() Then Exit Sub
+
+        ' The slots the status list shows now; each row's Tag is its slot index.
+        Dim Shown(39) As Boolean
+        For Each StatusItem As ListViewItem In Form_Main.ListView_RunStatus.Items
+            If StatusItem.Tag IsNot Nothing Then
+                Dim iTag As Integer = CInt(StatusItem.Tag)
+                If iTag >= 0 And iTag <= 39 Then Shown(iTag) = True
+            End If
+        Next
+
+        CheckedListBox_Status.BeginUpdate()
+        For i = 0 To CShort(Math.Min(39, UBound(Drive(MonitorAddress1).Status)))
+            With Drive(MonitorAddress1).Status(i)
+                If .Desc <> "" Then
+                    ItemSlot(CheckedListBox_Status.Items.Count) = i
+                    CheckedListBox_Status.Items.Add(.Addr & "  " & .Desc, Shown(i))
+                End If
+            End With
+        Next
+        CheckedListBox_Status.EndUpdate()
+    End Sub
+
+    Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        ' With no drive there is nothing to list, so the rows and the flag are left as they are and
+        ' only the rate is taken.
+        If HasMonitoredDrive() Then
+            Dim i As Short
+            Dim lvtem As ListViewItem
+            With Form_Main.ListView_RunStatus
+                .BeginUpdate()
+                .Items.Clear()
+                ' The rows are made as ComboBox_MonitorDrive1_TextChanged makes them.
+                For Each idx As Integer In CheckedListBox_Status.CheckedIndices
+                    i = ItemSlot(idx)
+                    lvtem = New ListViewItem(New String() {Drive(MonitorAddress1).Status(i).Addr, Drive(MonitorAddress1).Status(i).Desc, ""})
+                    lvtem.Tag = i
+                    lvtem.Name = "Status" & i
+                    .Items.AddRange(New ListViewItem() {lvtem})
+                Next
+                .EndUpdate()
+            End With
+            StatusItemsSelectedChanged = True
+        End If
+        If ComboBox_Rate.SelectedIndex >= 0 Then StatusFlashSpeed = CShort(ComboBox_Rate.SelectedIndex)
+
+        Me.DialogResult = DialogResult.OK
+        Me.Close()
+    End Sub
+
+    Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
+        Me.DialogResult = DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+End Class
