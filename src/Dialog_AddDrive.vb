@@ -6,10 +6,10 @@ Public Class Dialog_AddDrive
     Private Sub Dialog_AddDrive_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The last address's floor is lowered first, so a smaller saved range can be shown again.
         NumericUpDown_To.Minimum = 1
-        NumericUpDown_From.Value = Math.Max(1, Math.Min(247, CInt(SearchAddressFrom)))
+        NumericUpDown_From.Value = SearchAddressFrom
         ' Set here as well, since ValueChanged does not fire when the value was already shown.
         NumericUpDown_To.Minimum = NumericUpDown_From.Value
-        NumericUpDown_To.Value = Math.Max(NumericUpDown_To.Minimum, Math.Min(247, CInt(SearchAddressTo)))
+        NumericUpDown_To.Value = SearchAddressTo
     End Sub
 
     Private Sub NumericUpDown_From_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumericUpDown_From.ValueChanged

@@ -7,32 +7,18 @@ Public Class Dialog_MonitorSet
     ' The Status slot index of each entry in CheckedListBox_Status, in list order.
     Private ItemSlot(39) As Short
 
-    ''' <summary>
-    ''' True when a drive is being monitored and its status table is loaded.
-    ''' </summary>
-    Private Function HasMonitoredDrive() As Boolean
-        Return MonitorAddress1 > 0 AndAlso MonitorAddress1 <= UBound(Drive) AndAlso Drive(MonitorAddress1).Status IsNot Nothing
-    End Function
-
     Private Sub Dialog_MonitorSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim i As Short
-
-        ComboBox_Rate.SelectedIndex = Math.Max(0, Math.Min(ComboBox_Rate.Items.Count - 1, CInt(StatusFlashSpeed)))
-
+        ComboBox_Rate.SelectedIndex = StatusFlashSpeed
         CheckedListBox_Status.Items.Clear()
-        If Not HasMonitoredDrive() Then Exit Sub
+        ' Drive(0), "All", has no status items.
+        If Drive(MonitorAddress1).Status Is Nothing Then Exit Sub
 
         ' The slots the status list shows now; each row's Tag is its slot index.
         Dim Shown(39) As Boolean
         For Each StatusItem As ListViewItem In Form_Main.ListView_RunStatus.Items
-            If StatusItem.Tag IsNot Nothing Then
-                Dim iTag As Integer = CInt(StatusItem.Tag)
-                If iTag >= 0 And iTag <= 39 Then Shown(iTag) = True
-            End If
+            Shown(StatusItem.Tag) = True
         Next
-
-        CheckedListBox_Status.BeginUpdate()
-        For i = 0 To CShort(Math.Min(39, UBound(Drive(MonitorAddress1).Status)))
+        For i As Short = 0 To 39
             With Drive(MonitorAddress1).Status(i)
                 If .Desc <> "" Then
                     ItemSlot(CheckedListBox_Status.Items.Count) = i
@@ -40,13 +26,11 @@ Public Class Dialog_MonitorSet
                 End If
             End With
         Next
-        CheckedListBox_Status.EndUpdate()
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        ' With no drive there is nothing to list, so the rows and the flag are left as they are and
-        ' only the rate is taken.
-        If HasMonitoredDrive() Then
+        ' With no drive there is nothing to list, so only the rate is taken.
+        If Drive(MonitorAddress1).Status IsNot Nothing Then
             Dim i As Short
             Dim lvtem As ListViewItem
             With Form_Main.ListView_RunStatus
@@ -64,7 +48,7 @@ Public Class Dialog_MonitorSet
             End With
             StatusItemsSelectedChanged = True
         End If
-        If ComboBox_Rate.SelectedIndex >= 0 Then StatusFlashSpeed = CShort(ComboBox_Rate.SelectedIndex)
+        StatusFlashSpeed = CShort(ComboBox_Rate.SelectedIndex)
 
         Me.DialogResult = DialogResult.OK
         Me.Close()
