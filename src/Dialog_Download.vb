@@ -93,12 +93,14 @@ Public Class Dialog_Download
         Dialog_Progress.ProgressBar.Minimum = 0
         Dialog_Progress.ProgressBar.Maximum = Names.Count
         Dialog_Progress.Text = "Downloading the parameters ..."
+        ' The progress window is disposed, not closed: Mono ignores Close on it while this modal
+        ' dialog is the active form.
         Dialog_Progress.Show(Me)
         Application.DoEvents()
         For i As Integer = 0 To Names.Count - 1
             Dialog_Progress.ProgressBar.Value = i
             If Dialog_Progress.bCanceled Then
-                Dialog_Progress.Close()
+                Dialog_Progress.Dispose()
                 MessageBox.Show("This action has been cancelled!", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return -1
             End If
@@ -107,7 +109,7 @@ Public Class Dialog_Download
             If WriteFuncToINV(Target, Group, Index, Target.Para(Group, Index).MemoryValue) > &HFFFF& Then Failed += 1
             DelayMs(30)
         Next
-        Dialog_Progress.Close()
+        Dialog_Progress.Dispose()
         Return Failed
     End Function
 

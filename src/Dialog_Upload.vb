@@ -14,19 +14,21 @@ Public Class Dialog_Upload
         Dialog_Progress.ProgressBar.Minimum = 0
         Dialog_Progress.ProgressBar.Maximum = Names.Count
         Dialog_Progress.Text = "Uploading the parameters of " & INV.Desc & " ..."
+        ' The progress window is disposed, not closed: Mono ignores Close on it while this modal
+        ' dialog is the active form.
         Dialog_Progress.Show(Me)
         Application.DoEvents()
         For i As Integer = 0 To Names.Count - 1
             Dialog_Progress.ProgressBar.Value = i
             If Dialog_Progress.bCanceled Then
-                Dialog_Progress.Close()
+                Dialog_Progress.Dispose()
                 MessageBox.Show("This action has been cancelled!", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
             DropGroupIndex(Names(i), Group, Index)
             RtrnCode = ReadDriveFunc(INV.Address, Group + 240, Index)
             If RtrnCode > &HFFFF& Then
-                Dialog_Progress.Close()
+                Dialog_Progress.Dispose()
                 InfoTip(RtrnCode)
                 Return False
             End If
@@ -34,7 +36,7 @@ Public Class Dialog_Upload
             ' A 30 ms gap is kept between parameter reads.
             DelayMs(30)
         Next
-        Dialog_Progress.Close()
+        Dialog_Progress.Dispose()
         Return True
     End Function
 

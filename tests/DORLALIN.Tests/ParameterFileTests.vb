@@ -43,28 +43,31 @@ Public Class ParameterFileTests
                  Bus.Search()
                  Dim FileName As String = Path.GetTempFileName()
                  File.WriteAllLines(FileName, {"KE600", "P0-05=10.0", "P7-00=99.9"})
-                 Dim Download As Dialog_Download = Forms.Dialog_Download
-                 Download.Show()
-                 Try
-                     Download.LoadParameterFile(FileName)
-                     Dim Row As ListViewItem = Download.ListView_Parameters.Items(5)
-                     Row.Selected = True
-                     Row.Focused = True
-                     ' A letter in a decimal field is refused.
-                     Answer(New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "3a.0")),
-                            New Reply("Invalid Character"),
-                            New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "33.3")))
-                     Raise(Download, "ListView_Parameters_DoubleClick", Download.ListView_Parameters, EventArgs.Empty)
-                     Assert.Equal("33.3", Row.SubItems(2).Text)
-
-                     Assert.Equal(0, Download.DownloadParameters(2))
-                     Assert.Equal(333, ReadDriveFunc(2, 240, 5))
-                     ' P7-00 is read-only: the drive keeps its 75.0 kW.
-                     Assert.Equal(750, ReadDriveFunc(2, 247, 0))
-                 Finally
-                     Download.Hide()
-                     File.Delete(FileName)
-                 End Try
+                 Dim Shown As String = Nothing, Failed As Integer = -1
+                 ' The dialog is modal, as the program shows it; a letter in a decimal field is
+                 ' refused.
+                 Answer(New Reply("Dialog_Download", Sub(W)
+                                                          Dim Download As Dialog_Download = W
+                                                          Download.LoadParameterFile(FileName)
+                                                          Dim Row As ListViewItem = Download.ListView_Parameters.Items(5)
+                                                          Row.Selected = True
+                                                          Row.Focused = True
+                                                          Raise(Download, "ListView_Parameters_DoubleClick", Download.ListView_Parameters, EventArgs.Empty)
+                                                          Shown = Row.SubItems(2).Text
+                                                          Failed = Download.DownloadParameters(2)
+                                                          Download.Close()
+                                                      End Sub),
+                        New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "3a.0")),
+                        New Reply("Invalid Character"),
+                        New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "33.3")))
+                 Forms.Dialog_Download.ShowDialog()
+                 File.Delete(FileName)
+                 Assert.Equal("33.3", Shown)
+                 Assert.Equal(0, Failed)
+                 Assert.False(Forms.Dialog_Progress.Visible)
+                 Assert.Equal(333, ReadDriveFunc(2, 240, 5))
+                 ' P7-00 is read-only: the drive keeps its 75.0 kW.
+                 Assert.Equal(750, ReadDriveFunc(2, 247, 0))
              End Sub)
     End Sub
 
