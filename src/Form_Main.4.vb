@@ -204,11 +204,11 @@ Partial Public Class Form_Main
     End Sub
 
     Private Sub Panel_Logo_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel_Logo.MouseClick
-        If e.Button = Windows.Forms.MouseButtons.Left Then System.Diagnostics.Process.Start("http://en.drive-vendor.example")
+        If e.Button = Windows.Forms.MouseButtons.Left Then ShellOpen("http://en.drive-vendor.example")
     End Sub
 
     Private Sub ToolStripMenuItem_Web_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Web.Click
-        System.Diagnostics.Process.Start("http://en.drive-vendor.example")
+        ShellOpen("http://en.drive-vendor.example")
     End Sub
 
     Private Sub ToolStripMenuItem_Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Edit.Click
@@ -520,12 +520,12 @@ Partial Public Class Form_Main
 
     Private Sub ToolStripMenuItem_UserGuide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_UserGuide.Click
         Dim FileName As String = sWorkPath & "KE300 User's Manual.pdf"
-        System.Diagnostics.Process.Start(FileName)
+        ShellOpen(FileName)
     End Sub
 
     Private Sub ToolStripMenuItem_SoftwareHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_SoftwareHelp.Click
         Dim FileName As String = sWorkPath & "MIC V3.0 User Guide.pdf"
-        System.Diagnostics.Process.Start(FileName)
+        ShellOpen(FileName)
     End Sub
 
     Private Sub ToolStripMenuItem_Download_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Download.Click
@@ -538,6 +538,6 @@ Partial Public Class Form_Main
 
     Private Sub ToolStripButton_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton_Help.Click
         Dim FileName As String = sWorkPath & "MIC V3.0 User Guide.pdf"
-        System.Diagnostics.Process.Start(FileName)
+        ShellOpen(FileName)
     End Sub
 End Class

@@ -108,6 +108,18 @@ Module Module_Public
         If Box.Items.Count > 0 Then Box.SelectedIndex = 0
     End Sub
 
+    ''' <summary>
+    ''' Hands a document or a web address to the machine's opener. Mono's shell execute never falls
+    ''' back to xdg-open for a file that is not a program, so xdg-open is called directly there.
+    ''' </summary>
+    Public Sub ShellOpen(ByVal Target As String)
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+            Process.Start(Target)
+        Else
+            Process.Start("xdg-open", """" & Target & """")
+        End If
+    End Sub
+
 #Region "Drive link"
     ' Return codes above the 16-bit range.
     Private Const RTN_NoValue As Integer = &H10000      'A reply with no value: exception, bad frame or CRC
