@@ -7,10 +7,10 @@ Public Class Dialog_EditParaFile
 #Region "Dim Local/Private variable"
     Private M As Short
     Private P As Short
-    Private mMax As Integer
-    Private mMin As Integer
+    Private mMax As Double
+    Private mMin As Double
     Private Unitage As Single
-    Private newVal As Integer
+    Private newVal As Double
 #End Region
 
 #Region "Form Operations"
@@ -187,9 +187,16 @@ Public Class Dialog_EditParaFile
         End Select
 
         '======判断数值在范围内部
-        newVal = CInt(Val(Trim(TextBox_CurrentValue.Text)))
-        mMax = CInt(Val(Trim(TextBox_Max.Text)))
-        mMin = CInt(Val(Trim(TextBox_Min.Text)))
+        ' Compared unrounded; hex text is read as hex, as GetShowStr reads it.
+        If CurrentEditDrive.Para(M, P).Style = ENUM_ParaStyle.ParaStyle_1 Then
+            newVal = Val("&H" & Trim(TextBox_CurrentValue.Text) & "&")
+            mMax = Val("&H" & Trim(TextBox_Max.Text) & "&")
+            mMin = Val("&H" & Trim(TextBox_Min.Text) & "&")
+        Else
+            newVal = Val(Trim(TextBox_CurrentValue.Text))
+            mMax = Val(Trim(TextBox_Max.Text))
+            mMin = Val(Trim(TextBox_Min.Text))
+        End If
 
         If (newVal > mMax) Or (newVal < mMin) Then
 

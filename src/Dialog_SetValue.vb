@@ -2,9 +2,9 @@ Public Class Dialog_SetValue
 
     Private isnotFirst As Boolean
     Dim M As Short, P As Short
-    Private mMax, mMin As Integer
+    Private mMax, mMin As Double
     Private Unitage As Single
-    Private newVal As Integer
+    Private newVal As Double
 
     Private Function GetShowStr(ByVal gg As Short, ByVal ii As Short, ByVal vVal As String) As String
         Dim tt As String = ""
@@ -200,9 +200,16 @@ Public Class Dialog_SetValue
                     End If
                 Next
         End Select
-        newVal = Val(Trim(Me.TextBox_CurrentValue.Text))
-        mMax = Val(Trim(Me.TextBox_Max.Text))
-        mMin = Val(Trim(Me.TextBox_Min.Text))
+        ' Compared unrounded; hex text is read as hex, as GetShowStr reads it.
+        If CurrentDrive.Para(M, P).Style = 1 Then
+            newVal = Val("&H" & Trim(Me.TextBox_CurrentValue.Text) & "&")
+            mMax = Val("&H" & Trim(Me.TextBox_Max.Text) & "&")
+            mMin = Val("&H" & Trim(Me.TextBox_Min.Text) & "&")
+        Else
+            newVal = Val(Trim(Me.TextBox_CurrentValue.Text))
+            mMax = Val(Trim(Me.TextBox_Max.Text))
+            mMin = Val(Trim(Me.TextBox_Min.Text))
+        End If
         ' Empty text is excluded here, so it passes to the write step, which then skips writing.
         If (newVal > mMax Or newVal < mMin) AndAlso Trim(TextBox_CurrentValue.Text) <> "" Then
             MessageBox.Show("Value entered is outside the range for this parameter." & vbCrLf & "Please try again!", "Value Outside Range", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)

@@ -94,13 +94,15 @@ Partial Public Class Form_Main
                     GoTo nextdrive
             End Select
             ' 取机型代码
+            ' Group 12 takes its standard name for each drive; only a KE300A-01 renames it below.
+            KE300GroupName(12) = "PC - Multi-step command and simple PLC parameters group"
             Select Case StatusCode
                 Case 30000 : DriveCode = "KE300"
                 Case 30001 : DriveCode = "KE300X"
                 Case 40960 : DriveCode = "KE300A"
                 Case 60000 : DriveCode = "KE600"
                 ' This writes into the shared KE300GroupName table, which the group loop below
-                ' reads. Every drive added after this point gets this name for group 12.
+                ' reads for this drive's group nodes.
                 Case 40976 : DriveCode = "KE300A-01" : KE300GroupName(12) = "PC - Special parameters group for solar pump inverter"
                 Case 41024 : DriveCode = "KE300A-04"
             End Select
@@ -260,10 +262,12 @@ L1:
         TreeView_DriveList.SelectedNode = e.Node
         e.Node.ImageIndex = 1
         e.Node.SelectedImageIndex = 1
-        ' This resets the icon of the sibling at the previously opened position. It has to happen
-        ' before LastNodeIdx is overwritten on the next line.
-        e.Node.Parent.Nodes(LastNodeIdx).ImageIndex = 0
-        e.Node.Parent.Nodes(LastNodeIdx).SelectedImageIndex = 0
+        ' This resets the icon of the sibling at the previously opened position, where this drive
+        ' has one. It has to happen before LastNodeIdx is overwritten on the next line.
+        If LastNodeIdx < e.Node.Parent.Nodes.Count Then
+            e.Node.Parent.Nodes(LastNodeIdx).ImageIndex = 0
+            e.Node.Parent.Nodes(LastNodeIdx).SelectedImageIndex = 0
+        End If
         LastNodeIdx = e.Node.Index
         CurrentDrive = CType(e.Node.Parent.Tag, DriveType)
         ListView_CurrentDrive.Items(0).Text = e.Node.Parent.Text
@@ -449,10 +453,11 @@ L1:
     Private Sub ShowFuncCodeList( _
         ByVal SelectedDrive As DriveType, ByVal Group As Short, ByVal ForceFlesh As Boolean _
     )
-        ' Only the group number is compared, not the drive. Pass ForceFlesh as True to rebuild the
-        ' list for a group number that is already shown.
-        If (Group = nFuncCurrentGroup) And (Not ForceFlesh) Then Exit Sub
+        ' The list is kept only while it shows this group of this drive's own table. Pass
+        ' ForceFlesh as True to rebuild it anyway.
+        If (Group = nFuncCurrentGroup) And (SelectedDrive.Para Is FuncCurrentPara) And (Not ForceFlesh) Then Exit Sub
         nFuncCurrentGroup = Group
+        FuncCurrentPara = SelectedDrive.Para
         Dim FuncCodeCount As Short, ParaItem As New ListViewItem
         ListView_Parameters.Items.Clear()
         FuncCodeCount = 0

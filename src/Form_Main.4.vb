@@ -265,6 +265,8 @@ Partial Public Class Form_Main
     End Sub
 
     Private Sub ToolStripButton_RemoveDrive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton_RemoveDrive.Click
+        ' Only drive nodes, one level below the root, can be removed.
+        If TreeView_DriveList.SelectedNode Is Nothing OrElse TreeView_DriveList.SelectedNode.Level <> 1 Then Exit Sub
         Dim INV As DriveType = TreeView_DriveList.SelectedNode.Tag
         Dim RtrnCode As Integer
 
@@ -296,7 +298,7 @@ Partial Public Class Form_Main
 
     Private Sub ToolStripMenuItem_RemoveDrive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_RemoveDrive.Click
         ' Only drive nodes, one level below the root, can be removed.
-        If TreeView_DriveList.SelectedNode.Level <> 1 Then Exit Sub
+        If TreeView_DriveList.SelectedNode Is Nothing OrElse TreeView_DriveList.SelectedNode.Level <> 1 Then Exit Sub
         Dim INV As DriveType = TreeView_DriveList.SelectedNode.Tag
         Dim RtrnCode As Integer
 
@@ -418,7 +420,7 @@ Partial Public Class Form_Main
                     CurrentDrive.isActive = True
                     ToolStripStatusLabel_AlarmText.Text = ""
                 Case &H30000&   'CommEstablished fails
-                    ToolStripStatusLabel_AlarmText.Text = "The communication with <" & ComboBox_MonitorDrive1.Text & "> is failed!"
+                    ToolStripStatusLabel_AlarmText.Text = "The communication with <" & CurrentDrive.Desc & "> is failed!"
                     If sRefreshValuesTrigger = 1 Then
                         ToolStripStatusLabel_AlarmText.ForeColor = Color.Red
                         ToolStripStatusLabel_AlarmText.BackColor = Color.Yellow
@@ -428,7 +430,7 @@ Partial Public Class Form_Main
                     End If
                 Case Else   'Fault or Trip
                     CurrentDrive.isActive = False
-                    ToolStripStatusLabel_AlarmText.Text = "<" & ComboBox_MonitorDrive1.Text & "> is in fault state, Code: " & nStatusCode.ToString("X4")
+                    ToolStripStatusLabel_AlarmText.Text = "<" & CurrentDrive.Desc & "> is in fault state, Code: " & nStatusCode.ToString("X4")
             End Select
 
             'Set the Flash Frequency

@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 Partial Public Class Form_Main
     Private LastNodeIdx As Short = 0 '记录上一次选定的树状节点的Index，初始化为0（第一个节点）
+    Private FuncCurrentPara As Parameter(,) 'The table of the drive whose group the parameter list shows
 
     ''' <summary>
     ''' Holds one of the command constants below; it starts as IsIdl (0).
@@ -25,7 +26,7 @@ Partial Public Class Form_Main
     ''' </summary>
     Public Declare Auto Sub Sleep Lib "Kernel32.dll" Alias "Sleep" (ByVal dwMilliseconds As Integer)
 
-    Private Declare Ansi Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Long, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Long) As Long
+    Private Declare Ansi Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As IntPtr, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As IntPtr
 
     Public Sub New()
         InitializeComponent()

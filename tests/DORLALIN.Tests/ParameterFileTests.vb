@@ -45,7 +45,7 @@ Public Class ParameterFileTests
                  File.WriteAllLines(FileName, {"KE600", "P0-05=10.0", "P7-00=99.9"})
                  Dim Shown As String = Nothing, Failed As Integer = -1
                  ' The dialog is modal, as the program shows it; a letter in a decimal field is
-                 ' refused.
+                 ' refused, and so are values past the maximum, hex ones read as hex.
                  Answer(New Reply("Dialog_Download", Sub(W)
                                                           Dim Download As Dialog_Download = W
                                                           Download.LoadParameterFile(FileName)
@@ -54,18 +54,28 @@ Public Class ParameterFileTests
                                                           Row.Focused = True
                                                           Raise(Download, "ListView_Parameters_DoubleClick", Download.ListView_Parameters, EventArgs.Empty)
                                                           Shown = Row.SubItems(2).Text
+                                                          Row = Download.ListView_Parameters.FindItemWithText("P7-02")
+                                                          Row.Focused = True
+                                                          Raise(Download, "ListView_Parameters_DoubleClick", Download.ListView_Parameters, EventArgs.Empty)
+                                                          Shown &= " " & Row.SubItems(2).Text
                                                           Failed = Download.DownloadParameters(2)
                                                           Download.Close()
                                                       End Sub),
                         New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "3a.0")),
                         New Reply("Invalid Character"),
-                        New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "33.3")))
+                        New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "6500.4")),
+                        New Reply("Value Outside Range"),
+                        New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "33.3")),
+                        New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "10000")),
+                        New Reply("Value Outside Range"),
+                        New Reply("Dialog_EditParaFile", Sub(W) Enter(W, "1FF")))
                  Forms.Dialog_Download.ShowDialog()
                  File.Delete(FileName)
-                 Assert.Equal("33.3", Shown)
+                 Assert.Equal("33.3 01FF", Shown)
                  Assert.Equal(0, Failed)
                  Assert.False(Forms.Dialog_Progress.Visible)
                  Assert.Equal(333, ReadDriveFunc(2, 240, 5))
+                 Assert.Equal(&H1FF, ReadDriveFunc(2, 247, 2))
                  ' P7-00 is read-only: the drive keeps its 75.0 kW.
                  Assert.Equal(750, ReadDriveFunc(2, 247, 0))
              End Sub)

@@ -43,6 +43,17 @@ Public Class ParameterJobTests
                  Assert.Equal("Connected Inverter【1】", Root.Text)
                  Assert.Equal(-1, Window.ComboBox_ControlDriveAddress.FindString("【002】"))
                  Assert.Equal(-1, Window.ComboBox_MonitorDrive1.FindString("【002】"))
+                 ' Removal leaves the root and a group node where they are.
+                 For Each Node As TreeNode In {Root, Root.Nodes(0).Nodes(0)}
+                     Window.TreeView_DriveList.SelectedNode = Node
+                     Window.ToolStripButton_RemoveDrive.PerformClick()
+                     Assert.Equal("Connected Inverter【1】", Root.Text)
+                 Next
+
+                 ' The same group of the drive that is left gets that drive's rows.
+                 Raise(Window, "TreeView_DriveList_NodeMouseDoubleClick", Window.TreeView_DriveList, _
+                       New TreeNodeMouseClickEventArgs(Root.Nodes(0).Nodes(1), MouseButtons.Left, 2, 0, 0))
+                 Assert.Equal("P1-03", Window.ListView_Parameters.Items(3).Text)
              End Sub)
     End Sub
 
@@ -57,6 +68,8 @@ Public Class ParameterJobTests
                  ' P0-03 ranges up to P0-10, which the drive holds as 50.00.
                  Answer(New Reply("Dialog_SetValue", Sub(W) Enter(W, "60.00")),
                         New Reply("Value Outside Range"),
+                        New Reply("Dialog_SetValue", Sub(W) Enter(W, "50.4")),
+                        New Reply("Value Outside Range"),
                         New Reply("Dialog_SetValue", Sub(W) Enter(W, "12.34")))
                  Window.ToolStripMenuItem_Edit.PerformClick()
                  Assert.Equal(1234, ReadDriveFunc(1, 240, 3))
@@ -68,6 +81,18 @@ Public Class ParameterJobTests
                  Assert.Equal(1, Window.ListView_Parameters.Items.Count)
                  Window.ToolStripMenuItem_ShowDifferent.PerformClick()
                  Assert.Equal(11, Window.ListView_Parameters.Items.Count)
+
+                 ' A hex value is checked as hex: 10000 is past FFFF, 1FF is within it.
+                 Raise(Window, "TreeView_DriveList_NodeMouseDoubleClick", Window.TreeView_DriveList, _
+                       New TreeNodeMouseClickEventArgs(Window.TreeView_DriveList.Nodes(0).Nodes(0).Nodes(7), MouseButtons.Left, 2, 0, 0))
+                 Row = Window.ListView_Parameters.Items(2)
+                 Row.Selected = True
+                 Row.Focused = True
+                 Answer(New Reply("Dialog_SetValue", Sub(W) Enter(W, "10000")),
+                        New Reply("Value Outside Range"),
+                        New Reply("Dialog_SetValue", Sub(W) Enter(W, "1FF")))
+                 Window.ToolStripMenuItem_Edit.PerformClick()
+                 Assert.Equal(&H1FF, ReadDriveFunc(1, 247, 2))
              End Sub)
     End Sub
 
