@@ -13,7 +13,7 @@ Public Class Dialog_SetValue
         Dim jjj As Integer
         Select Case CurrentDrive.Para(M, P).Style
             '0:DEC; 1:Hex; 2:BIN
-            Case 0
+            Case ENUM_ParaStyle.ParaStyle_0
                 vvv = Val(vVal)
                 ' Exponent sets the number of decimals. For example, with 100, an input of 12.3 is
                 ' shown as "12.30".
@@ -31,7 +31,7 @@ Public Class Dialog_SetValue
                     Case Else
                         tt = vVal
                 End Select
-            Case 1
+            Case ENUM_ParaStyle.ParaStyle_1
                 ' The trailing "&" makes Val parse the text as a Long hex literal, so "ff" gives
                 ' 255.
                 iii = Val("&H" & vVal & "&")
@@ -47,7 +47,7 @@ Public Class Dialog_SetValue
                     Case 4
                         tt = UCase(iii.ToString("X4"))
                 End Select
-            Case 2
+            Case ENUM_ParaStyle.ParaStyle_2
                 jjj = Val(vVal)
                 ' The default's zero pattern sets the padding. With default "000", the input "5"
                 ' becomes "005".
@@ -111,10 +111,10 @@ Public Class Dialog_SetValue
             OK_Button.Enabled = False
         Else
             OK_Button.Enabled = True
-            If CurrentDrive.Para(M, P).CanWrite = 2 Then    '2:PrtRW
+            If CurrentDrive.Para(M, P).CanWrite = ENUM_RWState.RW_Reserved Then
                 Me.Text = "Read-Only"
                 TextBox_CurrentValue.ReadOnly = True
-            ElseIf CurrentDrive.Para(M, P).CanWrite = 1 And CurrentDrive.isRunning Then '1:RW
+            ElseIf CurrentDrive.Para(M, P).CanWrite = ENUM_RWState.RW_Stopped And CurrentDrive.isRunning Then
                 TextBox_CurrentValue.ReadOnly = True
                 Me.Text = "No editor when running"
             Else
@@ -169,7 +169,7 @@ Public Class Dialog_SetValue
 
         Select Case CurrentDrive.Para(M, P).Style
             '0:DEC; 1:Hex; 2:BIN
-            Case 0
+            Case ENUM_ParaStyle.ParaStyle_0
                 For k = 1 To Len(Me.TextBox_CurrentValue.Text)
                     aCharge = Mid(Me.TextBox_CurrentValue.Text, k, 1)
                     If ((Asc(aCharge) > 57 Or Asc(aCharge) < 48) And aCharge <> "." And aCharge <> "-") Then
@@ -179,7 +179,7 @@ Public Class Dialog_SetValue
                         Exit Sub
                     End If
                 Next
-            Case 1
+            Case ENUM_ParaStyle.ParaStyle_1
                 For k = 1 To Len(TextBox_CurrentValue.Text)
                     aCharge = Mid(TextBox_CurrentValue.Text, k, 1)
                     If Not ((Asc(aCharge) <= 57 And Asc(aCharge) >= 48) Or (Asc(aCharge) <= 70 And Asc(aCharge) >= 65) Or (Asc(aCharge) <= 102 And Asc(aCharge) >= 97)) Then
@@ -189,7 +189,7 @@ Public Class Dialog_SetValue
                         Exit Sub
                     End If
                 Next
-            Case 2
+            Case ENUM_ParaStyle.ParaStyle_2
                 For k = 1 To Len(Me.TextBox_CurrentValue.Text)
                     aCharge = Mid(Me.TextBox_CurrentValue.Text, k, 1)
                     If (Asc(aCharge) > 57 Or Asc(aCharge) < 48) Then
@@ -201,7 +201,7 @@ Public Class Dialog_SetValue
                 Next
         End Select
         ' Compared unrounded; hex text is read as hex, as GetShowStr reads it.
-        If CurrentDrive.Para(M, P).Style = 1 Then
+        If CurrentDrive.Para(M, P).Style = ENUM_ParaStyle.ParaStyle_1 Then
             newVal = Val("&H" & Trim(Me.TextBox_CurrentValue.Text) & "&")
             mMax = Val("&H" & Trim(Me.TextBox_Max.Text) & "&")
             mMin = Val("&H" & Trim(Me.TextBox_Min.Text) & "&")
@@ -219,7 +219,7 @@ Public Class Dialog_SetValue
         End If
         wValue = GetShowStr(M, P, Trim(TextBox_CurrentValue.Text))
         ' Read-only parameters are never written, but the dialog still closes with OK.
-        If CurrentDrive.Para(M, P).CanWrite <> 2 Then
+        If CurrentDrive.Para(M, P).CanWrite <> ENUM_RWState.RW_Reserved Then
             If TextBox_CurrentValue.Text <> "" Then
                 ' The EEPROM choice is stored before the write, so WriteFuncToINV sees the current
                 ' setting.

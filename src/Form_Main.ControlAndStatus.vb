@@ -50,37 +50,37 @@ Partial Public Class Form_Main
             ' 1 run forward, 2 run reverse, 3 jog forward, 4 jog reverse, 5 free stop, 6 ramp
             ' stop, 7 reset and 8 write set value. 0 means nothing is queued.
             Select Case ControlWord
-                Case 0
+                Case IsIdl
                     Exit Sub
-                Case 1
+                Case RunFWD
                     RtrnCode = WriteControlWord(ControlDriveAddress, "2000", "0001")
-                Case 2
+                Case RunREV
                     RtrnCode = WriteControlWord(ControlDriveAddress, "2000", "0002")
-                Case 3
+                Case JogFWD
                     RtrnCode = WriteControlWord(ControlDriveAddress, "2000", "0003")
-                Case 4
+                Case JogREV
                     RtrnCode = WriteControlWord(ControlDriveAddress, "2000", "0004")
-                Case 5
+                Case StopFree
                     RtrnCode = WriteControlWord(ControlDriveAddress, "2000", "0005")
                 ' A successful ramp stop reports Stopped itself and returns without reading the
                 ' run state back.
-                Case 6
+                Case StopRamp
                     RtrnCode = WriteControlWord(ControlDriveAddress, "2000", "0006")
                     If RtrnCode <= &HFFFF& Then
                         ToolStripStatusLabel_RunStopStatus.Text = "Inverter " & ControlDriveAddress & ": Stopped"
                         ControlWord = 0
                         Exit Sub
                     End If
-                Case 7
+                Case Reset
                     RtrnCode = WriteControlWord(ControlDriveAddress, "2000", "0007")
-                Case 8
+                Case SetCommsValue
                     ' The set value goes out as function 16 with the text shown in the box.
                     Dim StrSetValue As String = Trim(NumericUpDown_SetValue.Text)
                     RtrnCode = WriteFuncToINV(CurrentControlDrive, 16, 0, StrSetValue)
             End Select
 
-            ' &H50000 ends the command at once, with no retry and no run-state read.
-            If RtrnCode = &H50000& Then
+            ' RTN_PortClosed ends the command at once, with no retry and no run-state read.
+            If RtrnCode = RTN_PortClosed Then
                 ControlWord = 0
                 Exit Sub
             End If
@@ -132,7 +132,7 @@ Partial Public Class Form_Main
     ''' </summary>
     Private Sub Button_SetValue_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_SetValue.Click
         If ControlCMD Then Exit Sub
-        ControlCMD = 8
+        ControlCMD = SetCommsValue
     End Sub
 
     Private Sub NumericUpDown_SetValue_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NumericUpDown_SetValue.KeyPress
@@ -146,32 +146,32 @@ Partial Public Class Form_Main
 
     Private Sub Button_RunFWD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_RunFWD.Click
         If ControlCMD Then Exit Sub
-        ControlCMD = 1
+        ControlCMD = RunFWD
     End Sub
 
     Private Sub Button_StopFree_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_StopFree.Click
         If ControlCMD Then Exit Sub
-        ControlCMD = 5
+        ControlCMD = StopFree
     End Sub
 
     Private Sub Button_StopRamp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_StopRamp.Click
         If ControlCMD Then Exit Sub
-        ControlCMD = 6
+        ControlCMD = StopRamp
     End Sub
 
     Private Sub Button_Reset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Reset.Click
         If ControlCMD Then Exit Sub
-        ControlCMD = 7
+        ControlCMD = Reset
     End Sub
 
     Private Sub Button_RunREV_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_RunREV.Click
         If ControlCMD Then Exit Sub
-        ControlCMD = 2
+        ControlCMD = RunREV
     End Sub
 
     Private Sub Button_JogFWD_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button_JogFWD.MouseDown
         If ControlCMD Then Exit Sub
-        ControlCMD = 3
+        ControlCMD = JogFWD
     End Sub
 
     ''' <summary>
@@ -179,17 +179,17 @@ Partial Public Class Form_Main
     ''' last tick is replaced and never sent. The Tag makes the next tick queue the stop again.
     ''' </summary>
     Private Sub Button_JogFWD_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button_JogFWD.MouseUp
-        ControlCMD = 6
+        ControlCMD = StopRamp
         Button_JogFWD.Tag = 1
     End Sub
 
     Private Sub Button_JogREV_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button_JogREV.MouseDown
         If ControlCMD Then Exit Sub
-        ControlCMD = 4
+        ControlCMD = JogREV
     End Sub
 
     Private Sub Button_JogREV_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button_JogREV.MouseUp
-        ControlCMD = 6
+        ControlCMD = StopRamp
         Button_JogREV.Tag = 1
     End Sub
 
@@ -377,8 +377,8 @@ Partial Public Class Form_Main
 
         ' A jog button released since the last tick forces a ramp stop before anything else is
         ' sent.
-        If Button_JogFWD.Tag = 1 Then ControlCMD = 6 : Button_JogFWD.Tag = 0
-        If Button_JogREV.Tag = 1 Then ControlCMD = 6 : Button_JogREV.Tag = 0
+        If Button_JogFWD.Tag = 1 Then ControlCMD = StopRamp : Button_JogFWD.Tag = 0
+        If Button_JogREV.Tag = 1 Then ControlCMD = StopRamp : Button_JogREV.Tag = 0
         If ControlCMD Then
             ControlDriveAddress = Val(Mid$(ComboBox_ControlDriveAddress.SelectedItem, 2, 3))
             CurrentControlDrive = Drive(ControlDriveAddress)
@@ -412,14 +412,14 @@ Partial Public Class Form_Main
 
             'Read the fault status
             ToolStripStatusLabel_AlarmText.BackColor = ToolStripStatusLabel_CommsSetting.BackColor
-            ' Function 128 gives 0 when healthy, &H30000 when the link failed, and otherwise a
+            ' Function 128 gives 0 when healthy, RTN_NoReply when the link failed, and otherwise a
             ' fault code shown as four hex digits. A comm failure leaves isActive unchanged.
             nStatusCode = ReadDriveFunc(CurrentDrive.Address, 128, 0)
             Select Case nStatusCode
                 Case 0 'Status ok
                     CurrentDrive.isActive = True
                     ToolStripStatusLabel_AlarmText.Text = ""
-                Case &H30000&   'CommEstablished fails
+                Case RTN_NoReply   'CommEstablished fails
                     ToolStripStatusLabel_AlarmText.Text = "The communication with <" & CurrentDrive.Desc & "> is failed!"
                     If sRefreshValuesTrigger = 1 Then
                         ToolStripStatusLabel_AlarmText.ForeColor = Color.Red
@@ -462,7 +462,7 @@ Partial Public Class Form_Main
             If Me.ComboBox_MonitorDrive1.Text = "【None】" Then StatusFlashEnabled = False
             ' nStatusCode still holds the fault read here, so the status list isn't refreshed
             ' while the link is down.
-            If StatusFlashEnabled And nStatusCode <> &H30000& Then ReadStatus() : sFlashTimer = 0 : StatusFlashEnabled = False
+            If StatusFlashEnabled And nStatusCode <> RTN_NoReply Then ReadStatus() : sFlashTimer = 0 : StatusFlashEnabled = False
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

@@ -474,11 +474,11 @@ L1:
             ' A CanWrite of 0, 1 or 2 picks state image 2, 3 or 4. Any other value leaves the row
             ' without a state image.
             Select Case SelectedDrive.Para(Group, FuncCodeCount).CanWrite
-                Case 0
+                Case ENUM_RWState.RW_Running
                     ParaItem.StateImageIndex = 2
-                Case 1
+                Case ENUM_RWState.RW_Stopped
                     ParaItem.StateImageIndex = 3
-                Case 2
+                Case ENUM_RWState.RW_Reserved
                     ParaItem.StateImageIndex = 4
             End Select
             ListView_Parameters.Items.AddRange(New ListViewItem() {ParaItem})
@@ -551,17 +551,16 @@ L1:
             ParaValue = ReadDriveFunc(SelectedDrive.Address, FuncGroup, FuncIndex)
             RetryCount += 1
         Loop Until RetryCount >= nRetryCount Or ParaValue <= 65535
-        ' A result of exactly 65536 means no value was read. The row then keeps its old text,
-        ' colour and Tag.
-        If ParaValue = 65536 Then Exit Sub
+        ' RTN_NoValue means no value was read. The row then keeps its old text, colour and Tag.
+        If ParaValue = RTN_NoValue Then Exit Sub
         ' Tag caches the last raw value shown in this row. An unchanged reading skips the redraw
         ' unless ForceFlesh is set.
         If Not ForceFlesh And ListView_Parameters.Items(idx).Tag = ParaValue Then Exit Sub
         ListView_Parameters.Items(idx).Tag = ParaValue
         SelectedDrive.Para(GroupIndex, ParaIndex).MemoryValue = GenValue(GroupIndex, ParaIndex, ParaValue)
         ListView_Parameters.Items(idx).SubItems(2).Text = SelectedDrive.Para(GroupIndex, ParaIndex).MemoryValue
-        ' Rows with CanWrite 2 are never coloured and keep whatever background they already had.
-        If SelectedDrive.Para(GroupIndex, ParaIndex).CanWrite = 2 Then Exit Sub
+        ' Read-only rows are never coloured and keep whatever background they already had.
+        If SelectedDrive.Para(GroupIndex, ParaIndex).CanWrite = ENUM_RWState.RW_Reserved Then Exit Sub
         ' The check compares the formatted text, so a value only counts as default when GenValue
         ' produces exactly the DefaultValue string.
         If Not SelectedDrive.Para(GroupIndex, ParaIndex).MemoryValue = SelectedDrive.Para(GroupIndex, ParaIndex).DefaultValue Then
@@ -633,7 +632,7 @@ L0:
             ' On OK the row is redrawn from CurrentDrive.Para(Group, Idx), so the dialog's result
             ' must already be stored there.
             ListView_Parameters.SelectedItems(0).SubItems(2).Text = CurrentDrive.Para(Group, Idx).MemoryValue
-            If Not CurrentDrive.Para(Group, Idx).CanWrite = 2 Then
+            If Not CurrentDrive.Para(Group, Idx).CanWrite = ENUM_RWState.RW_Reserved Then
                 If Not CurrentDrive.Para(Group, Idx).MemoryValue = CurrentDrive.Para(Group, Idx).DefaultValue Then
                     ListView_Parameters.SelectedItems(0).BackColor = Color.MistyRose
                 Else

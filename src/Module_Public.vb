@@ -122,9 +122,9 @@ Module Module_Public
 
 #Region "Drive link"
     ' Return codes above the 16-bit range.
-    Private Const RTN_NoValue As Integer = &H10000      'A reply with no value: exception, bad frame or CRC
-    Private Const RTN_NoReply As Integer = &H30000      'Nothing came back before the time-out
-    Private Const RTN_PortClosed As Integer = &H50000   'The port is not open, nothing was sent
+    Public Const RTN_NoValue As Integer = &H10000      'A reply with no value: exception, bad frame or CRC
+    Public Const RTN_NoReply As Integer = &H30000      'Nothing came back before the time-out
+    Public Const RTN_PortClosed As Integer = &H50000   'The port is not open, nothing was sent
     Private Const ReplyTimeout As Integer = 100         'ms
 
     ''' <summary>
