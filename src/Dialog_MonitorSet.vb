@@ -32,17 +32,17 @@ Public Class Dialog_MonitorSet
         ' With no drive there is nothing to list, so only the rate is taken.
         If Drive(MonitorAddress1).Status IsNot Nothing Then
             Dim i As Short
-            Dim lvtem As ListViewItem
+            Dim lvItem As ListViewItem
             With Form_Main.ListView_RunStatus
                 .BeginUpdate()
                 .Items.Clear()
                 ' The rows are made as ComboBox_MonitorDrive1_TextChanged makes them.
                 For Each idx As Integer In CheckedListBox_Status.CheckedIndices
                     i = ItemSlot(idx)
-                    lvtem = New ListViewItem(New String() {Drive(MonitorAddress1).Status(i).Addr, Drive(MonitorAddress1).Status(i).Desc, ""})
-                    lvtem.Tag = i
-                    lvtem.Name = "Status" & i
-                    .Items.AddRange(New ListViewItem() {lvtem})
+                    lvItem = New ListViewItem(New String() {Drive(MonitorAddress1).Status(i).Addr, Drive(MonitorAddress1).Status(i).Desc, ""})
+                    lvItem.Tag = i
+                    lvItem.Name = "Status" & i
+                    .Items.Add(lvItem)
                 Next
                 .EndUpdate()
             End With

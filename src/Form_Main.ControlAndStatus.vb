@@ -193,7 +193,7 @@ Partial Public Class Form_Main
         Button_JogREV.Tag = 1
     End Sub
 
-    Private Sub TabPage1_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabPage_ControlPanel.SizeChanged
+    Private Sub TabPage_ControlPanel_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabPage_ControlPanel.SizeChanged
         ' The panel never gets narrower than 800. A smaller tab cuts it off instead of squeezing
         ' it.
         If TabPage_ControlPanel.Width < 800 Then
@@ -233,12 +233,12 @@ Partial Public Class Form_Main
                     ParaList(i) = ListView_Parameters.Items.Item(i)
                 Next
                 ListView_Parameters.BeginUpdate()
-                For Each lvtem As ListViewItem In New ArrayList(ListView_Parameters.Items)
-                    Select Case lvtem.BackColor
+                For Each lvItem As ListViewItem In New ArrayList(ListView_Parameters.Items)
+                    Select Case lvItem.BackColor
                         ' Only rows with plain white background are hidden. Rows colored as
                         ' differing stay.
                         Case Color.White
-                            lvtem.Remove()
+                            lvItem.Remove()
                     End Select
                 Next
                 ListView_Parameters.EndUpdate()
@@ -258,61 +258,61 @@ Partial Public Class Form_Main
 
     Private Sub ToolStripButton_Upload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton_Upload.Click
         ' The timer's earlier state is restored afterwards, so a stopped poll stays stopped.
-        Dim OldStatus As Boolean = Timer_ReadStatus.Enabled
+        Dim PreviousTimerState As Boolean = Timer_ReadStatus.Enabled
         Timer_ReadStatus.Enabled = False
         Dialog_Upload.ShowDialog()
-        Timer_ReadStatus.Enabled = OldStatus
+        Timer_ReadStatus.Enabled = PreviousTimerState
     End Sub
 
     Private Sub ToolStripButton_RemoveDrive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton_RemoveDrive.Click
         ' Only drive nodes, one level below the root, can be removed.
         If TreeView_DriveList.SelectedNode Is Nothing OrElse TreeView_DriveList.SelectedNode.Level <> 1 Then Exit Sub
         Dim INV As DriveType = TreeView_DriveList.SelectedNode.Tag
-        Dim RtrnCode As Integer
+        Dim DriveIdx As Integer
 
-        RtrnCode = ComboBox_ControlDriveAddress.FindString(INV.Desc)
+        DriveIdx = ComboBox_ControlDriveAddress.FindString(INV.Desc)
         ' The selection moves to index 0 before the item is removed, so the combo never keeps a
         ' removed drive selected.
-        If ComboBox_ControlDriveAddress.SelectedIndex = RtrnCode Then ComboBox_ControlDriveAddress.SelectedIndex = 0
-        ComboBox_ControlDriveAddress.Items.RemoveAt(RtrnCode)
-        RtrnCode = ComboBox_MonitorDrive1.FindString(INV.Desc)
+        If ComboBox_ControlDriveAddress.SelectedIndex = DriveIdx Then ComboBox_ControlDriveAddress.SelectedIndex = 0
+        ComboBox_ControlDriveAddress.Items.RemoveAt(DriveIdx)
+        DriveIdx = ComboBox_MonitorDrive1.FindString(INV.Desc)
         ' Removing the monitored drive also empties the status list.
-        If ComboBox_MonitorDrive1.SelectedIndex = RtrnCode Then ComboBox_MonitorDrive1.SelectedIndex = 0 : ListView_RunStatus.Items.Clear()
-        ComboBox_MonitorDrive1.Items.RemoveAt(RtrnCode)
+        If ComboBox_MonitorDrive1.SelectedIndex = DriveIdx Then ComboBox_MonitorDrive1.SelectedIndex = 0 : ListView_RunStatus.Items.Clear()
+        ComboBox_MonitorDrive1.Items.RemoveAt(DriveIdx)
         If INV.Address = CurrentDrive.Address Then ListView_Parameters.Items.Clear() : ListView_CurrentDrive.Items.Item(0).Text = "【000】Inverter0:Disconnected" : ToolStripStatusLabel_CurrentDrive.Text = "【000】Inverter0:Disconnected"
         TreeView_DriveList.SelectedNode.Remove()
 
         DriveCount -= 1
         ' For example, 3 remaining drives gives "Connected Inverter【3】".
-        TreeView_DriveList.Nodes.Item(0).Text = "Connected Inverter【" & CInt(DriveCount).ToString("D") & "】"
+        TreeView_DriveList.Nodes.Item(0).Text = "Connected Inverter【" & DriveCount.ToString("D") & "】"
         ' With no drives left the lists are emptied and polling stops.
         If DriveCount = 0 Then ListView_Parameters.Items.Clear() : ComboBox_ControlDriveAddress.Items.Clear() : ComboBox_MonitorDrive1.Items.Clear() : Timer_ReadStatus.Enabled = False : ListView_RunStatus.Items.Clear() : ListView_CurrentDrive.Items.Item(0).Text = "【000】Inverter0:Disconnected" : ToolStripStatusLabel_CurrentDrive.Text = "【000】Inverter0:Disconnected"
     End Sub
 
     Private Sub ToolStripMenuItem_Upload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Upload.Click
-        Dim OldStatus As Boolean = Timer_ReadStatus.Enabled
+        Dim PreviousTimerState As Boolean = Timer_ReadStatus.Enabled
         Timer_ReadStatus.Enabled = False
         Dialog_Upload.ShowDialog()
-        Timer_ReadStatus.Enabled = OldStatus
+        Timer_ReadStatus.Enabled = PreviousTimerState
     End Sub
 
     Private Sub ToolStripMenuItem_RemoveDrive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_RemoveDrive.Click
         ' Only drive nodes, one level below the root, can be removed.
         If TreeView_DriveList.SelectedNode Is Nothing OrElse TreeView_DriveList.SelectedNode.Level <> 1 Then Exit Sub
         Dim INV As DriveType = TreeView_DriveList.SelectedNode.Tag
-        Dim RtrnCode As Integer
+        Dim DriveIdx As Integer
 
-        RtrnCode = ComboBox_ControlDriveAddress.FindString(INV.Desc)
-        If ComboBox_ControlDriveAddress.SelectedIndex = RtrnCode Then ComboBox_ControlDriveAddress.SelectedIndex = 0
-        ComboBox_ControlDriveAddress.Items.RemoveAt(RtrnCode)
-        RtrnCode = ComboBox_MonitorDrive1.FindString(INV.Desc)
-        If ComboBox_MonitorDrive1.SelectedIndex = RtrnCode Then ComboBox_MonitorDrive1.SelectedIndex = 0 : ListView_RunStatus.Items.Clear()
-        ComboBox_MonitorDrive1.Items.RemoveAt(RtrnCode)
+        DriveIdx = ComboBox_ControlDriveAddress.FindString(INV.Desc)
+        If ComboBox_ControlDriveAddress.SelectedIndex = DriveIdx Then ComboBox_ControlDriveAddress.SelectedIndex = 0
+        ComboBox_ControlDriveAddress.Items.RemoveAt(DriveIdx)
+        DriveIdx = ComboBox_MonitorDrive1.FindString(INV.Desc)
+        If ComboBox_MonitorDrive1.SelectedIndex = DriveIdx Then ComboBox_MonitorDrive1.SelectedIndex = 0 : ListView_RunStatus.Items.Clear()
+        ComboBox_MonitorDrive1.Items.RemoveAt(DriveIdx)
         If INV.Address = CurrentDrive.Address Then ListView_Parameters.Items.Clear() : ListView_CurrentDrive.Items.Item(0).Text = "【000】Inverter0:Disconnected" : ToolStripStatusLabel_CurrentDrive.Text = "【000】Inverter0:Disconnected"
         TreeView_DriveList.SelectedNode.Remove()
 
         DriveCount -= 1
-        TreeView_DriveList.Nodes.Item(0).Text = "Connected Inverter【" & CInt(DriveCount).ToString("D") & "】"
+        TreeView_DriveList.Nodes.Item(0).Text = "Connected Inverter【" & DriveCount.ToString("D") & "】"
         If DriveCount = 0 Then ListView_Parameters.Items.Clear() : ComboBox_ControlDriveAddress.Items.Clear() : ComboBox_MonitorDrive1.Items.Clear() : Timer_ReadStatus.Enabled = False : ListView_RunStatus.Items.Clear() : ListView_CurrentDrive.Items.Item(0).Text = "【000】Inverter0:Disconnected" : ToolStripStatusLabel_CurrentDrive.Text = "【000】Inverter0:Disconnected"
     End Sub
 
@@ -324,12 +324,12 @@ Partial Public Class Form_Main
     End Sub
 
     Private Sub ToolStripButton_Download_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton_Download.Click
-        Dim OldStatus As Boolean = Timer_ReadStatus.Enabled
+        Dim PreviousTimerState As Boolean = Timer_ReadStatus.Enabled
         Timer_ReadStatus.Enabled = False
         ' The list is emptied so entries from an earlier download don't show.
         Dialog_Download.ListView_Parameters.Items.Clear()
         Dialog_Download.ShowDialog()
-        Timer_ReadStatus.Enabled = OldStatus
+        Timer_ReadStatus.Enabled = PreviousTimerState
     End Sub
 
     Private Sub ComboBox_MonitorDrive1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_MonitorDrive1.TextChanged, ComboBox_MonitorDrive1.SelectedIndexChanged
@@ -345,17 +345,17 @@ Partial Public Class Form_Main
             ' changes keep the current rows.
             If Not StatusItemsSelectedChanged Then
                 Dim nDriveAddress As Short = Val(Mid$(ComboBox_MonitorDrive1.SelectedItem, 2, 3))
-                Dim lvtem As New ListViewItem
+                Dim lvItem As ListViewItem
 
                 Me.ListView_RunStatus.Items.Clear()
                 Dim i As Short = 0
                 ' At most five rows, ending at the first slot with no description. Each Tag holds
                 ' its Status slot index, which ReadStatus uses.
                 Do While i <= 4 And Drive(nDriveAddress).Status(i).Desc <> ""
-                    lvtem = New ListViewItem(New String() {Drive(nDriveAddress).Status(i).Addr, Drive(nDriveAddress).Status(i).Desc, ""})
-                    lvtem.Tag = i
-                    lvtem.Name = "Status" & i
-                    ListView_RunStatus.Items.AddRange(New ListViewItem() {lvtem})
+                    lvItem = New ListViewItem(New String() {Drive(nDriveAddress).Status(i).Addr, Drive(nDriveAddress).Status(i).Desc, ""})
+                    lvItem.Tag = i
+                    lvItem.Name = "Status" & i
+                    ListView_RunStatus.Items.Add(lvItem)
                     i += 1
                 Loop
                 StatusItemsSelectedChanged = True
@@ -477,30 +477,29 @@ Partial Public Class Form_Main
     ''' </summary>
     Private Sub ReadStatus()
         If ListView_RunStatus.Items.Count > 0 Then
-            Dim nStatus As Boolean
-            Dim nAlarm As Boolean
-            Dim nHardFilter As Boolean
-            Dim nSoftFilter As Boolean
+            Dim bStatus As Boolean
+            Dim bAlarm As Boolean
+            Dim bHardFilter As Boolean
+            Dim bSoftFilter As Boolean
 
             ' Items are grouped by their Tag range so that each group is read once per refresh,
             ' not once per item.
             For Each StatusItem As ListViewItem In ListView_RunStatus.Items
                 If StatusItem.Tag <= 7 Then
-                    nStatus = True
+                    bStatus = True
                 ElseIf StatusItem.Tag > 7 And StatusItem.Tag <= 15 Then
-                    nAlarm = True
+                    bAlarm = True
                 ElseIf StatusItem.Tag > 15 And StatusItem.Tag <= 23 Then
-                    nHardFilter = True
+                    bHardFilter = True
                 ElseIf StatusItem.Tag > 24 And StatusItem.Tag <= 32 Then
-                    nSoftFilter = True
+                    bSoftFilter = True
                 End If
             Next
 
-            Dim i As Integer
-            If nStatus Then i = ReadStatusPara(Drive(MonitorAddress1), 1)
-            If nAlarm Then i = ReadStatusPara(Drive(MonitorAddress1), 2)
-            If nHardFilter Then i = ReadStatusPara(Drive(MonitorAddress1), 3)
-            If nSoftFilter Then i = ReadStatusPara(Drive(MonitorAddress1), 4)
+            If bStatus Then ReadStatusPara(Drive(MonitorAddress1), 1)
+            If bAlarm Then ReadStatusPara(Drive(MonitorAddress1), 2)
+            If bHardFilter Then ReadStatusPara(Drive(MonitorAddress1), 3)
+            If bSoftFilter Then ReadStatusPara(Drive(MonitorAddress1), 4)
 
             ListView_RunStatus.BeginUpdate()
             For Each StatusItem As ListViewItem In ListView_RunStatus.Items
@@ -531,11 +530,11 @@ Partial Public Class Form_Main
     End Sub
 
     Private Sub ToolStripMenuItem_Download_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Download.Click
-        Dim OldStatus As Boolean = Timer_ReadStatus.Enabled
+        Dim PreviousTimerState As Boolean = Timer_ReadStatus.Enabled
         Timer_ReadStatus.Enabled = False
         Dialog_Download.ListView_Parameters.Items.Clear()
         Dialog_Download.ShowDialog()
-        Timer_ReadStatus.Enabled = OldStatus
+        Timer_ReadStatus.Enabled = PreviousTimerState
     End Sub
 
     Private Sub ToolStripButton_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton_Help.Click

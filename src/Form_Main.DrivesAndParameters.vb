@@ -8,7 +8,7 @@ Partial Public Class Form_Main
     Private Sub ToolStripButton_AddDrive_Click( _
         ByVal sender As Object, ByVal e As System.EventArgs _
     ) Handles ToolStripButton_AddDrive.Click
-        Dim ModelNumber          As Short
+        Dim DriveAddress         As Short
         Dim DriveCode            As String = "KE300"
         Dim StatusCode           As Integer
         Dim StatusVal            As String
@@ -27,10 +27,10 @@ Partial Public Class Form_Main
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1 _
             )
             ' 用户选择否，终止交互
-            If Not TestResult = vbYes Then GoTo L1
+            If Not TestResult = vbYes Then GoTo StayOffline
             ' 用户选择是，继续检查通讯情况
             Dialog_CommsSetting.ShowDialog()
-            If Not Dialog_CommsSetting.DialogResult = DialogResult.OK Then GoTo L1
+            If Not Dialog_CommsSetting.DialogResult = DialogResult.OK Then GoTo StayOffline
             ' 使用刚刚选择的通讯设置，进行通讯测试
             ' 如果失败，切回离线状态，返回
             If Not SetOnline(True) Then
@@ -43,7 +43,7 @@ Partial Public Class Form_Main
         If Not Dialog_AddDrive.DialogResult = DialogResult.OK Then Exit Sub
         ' The timer state is saved so it can be restored once the scan finishes. Status polling
         ' stays off while the addresses are being read.
-        Dim Timer As Boolean = Timer_ReadStatus.Enabled
+        Dim PreviousTimerState As Boolean = Timer_ReadStatus.Enabled
         Timer_ReadStatus.Enabled = False ' 开始扫描之后，停止“状态监视定时器”
         ' 初始化进度条件，显示操作对话
         Dialog_Progress.ProgressBar.Minimum = SearchAddressFrom
@@ -61,10 +61,10 @@ Partial Public Class Form_Main
         ' Index 0 of the control list is the "All" entry, so drive entries start at index 1.
         ComboBox_ControlDriveAddress.Items.Add("【000】All")
         TreeView_DriveList.Nodes(0).Nodes.Clear()
-        For ModelNumber = SearchAddressFrom To SearchAddressTo
+        For DriveAddress = SearchAddressFrom To SearchAddressTo
             ' 更新进度条信息
-            Dialog_Progress.ProgressBar.Value = ModelNumber
-            Dialog_Progress.Text = "Searching address【" & CStr(ModelNumber) & _
+            Dialog_Progress.ProgressBar.Value = DriveAddress
+            Dialog_Progress.Text = "Searching address【" & CStr(DriveAddress) & _
                 "】, 【" & CStr(DriveCount) & "】inverter(s) have been detected"
             ' 如果用户主动取消了扫描，清空列表并终止。
             If Dialog_Progress.bCanceled Then
@@ -82,7 +82,7 @@ Partial Public Class Form_Main
                 Exit Sub
             End If
             ' 对当前地址进行读取，并检查是否有变频器
-            StatusCode = ReadDriveFunc(ModelNumber, 247, 10)
+            StatusCode = ReadDriveFunc(DriveAddress, 247, 10)
             ' A result at or above 65536 lies outside the 16-bit register range, so this address
             ' counts as having no drive.
             If StatusCode >= 65536 Then GoTo nextdrive
@@ -108,9 +108,9 @@ Partial Public Class Form_Main
             End Select
 
             ' 取功率
-            Dim CurPower As Single = ReadDriveFunc(ModelNumber, 247, 0) / 10
+            Dim CurPower As Single = ReadDriveFunc(DriveAddress, 247, 0) / 10
             ' 取状态
-            StatusCode = ReadDriveFunc(ModelNumber, 128, 0)
+            StatusCode = ReadDriveFunc(DriveAddress, 128, 0)
             ' A zero in the status register means healthy. Any other value is shown as a fault.
             If StatusCode = 0 Then
                 StatusVal = "Healthy"
@@ -135,13 +135,13 @@ Partial Public Class Form_Main
             ' 读取状态配置
             DriveStatus = InitialStatusArray(DriveCode)
             ' 创建一个 DriveType 类型的实例。并将此实例与新添加的控件绑定
-            NewDrive.Name = "Inverter" & CStr(ModelNumber)
+            NewDrive.Name = "Inverter" & CStr(DriveAddress)
             NewDrive.Type = DriveCode
-            NewDrive.Address = ModelNumber
+            NewDrive.Address = DriveAddress
             ' The zero-padded address makes each description unique, for example address 5 with
             ' KE300 gives "【005】Inverter5-KE300". FindString in the remove handler relies on this,
             ' since it matches on the start of the text.
-            NewDrive.Desc = "【" & ModelNumber.ToString("D3") & "】Inverter" & CStr(ModelNumber) & "-" & DriveCode
+            NewDrive.Desc = "【" & DriveAddress.ToString("D3") & "】Inverter" & CStr(DriveAddress) & "-" & DriveCode
             NewDrive.Power = CurPower
             NewDrive.CommsIdx = SerialPort.PortName
             NewDrive.baud = SerialPort.BaudRate
@@ -152,11 +152,11 @@ Partial Public Class Form_Main
             ' 将驱动器总数进行更新
             DriveCount += 1
             ' 添加到驱动器结构中
-            Drive(ModelNumber) = NewDrive
+            Drive(DriveAddress) = NewDrive
             ' 添加到图形界面中
             ' a) 添加到状态监视列表
             Dim NewNode = New TreeNode(NewDrive.Desc & ":" & StatusVal)
-            NewNode.Name = "Drive" & CStr(ModelNumber)
+            NewNode.Name = "Drive" & CStr(DriveAddress)
             NewNode.Tag = NewDrive
             TreeView_DriveList.Nodes(0).Nodes.Add(NewNode)
             ' b) 添加到驱动器选择下拉列表
@@ -187,7 +187,7 @@ Partial Public Class Form_Main
 nextdrive:  DelayMs(30)
         Next
         Dialog_Progress.Close()
-        Timer_ReadStatus.Enabled = Timer ' 扫描完毕，恢复“状态监视定时器”
+        Timer_ReadStatus.Enabled = PreviousTimerState ' 扫描完毕，恢复“状态监视定时器”
         If DriveCount = 0 Then
             ' 如果没有检查到变频器，复位在线状态显示
             MessageBox.Show("Failed to detect the inverter! " & vbCrLf & _
@@ -235,7 +235,7 @@ nextdrive:  DelayMs(30)
                 Timer_ReadStatus.Enabled = True
             End If
         End If
-L1:
+StayOffline:
     End Sub
     Private Sub TreeView_DriveList_AfterCollapse( _
         ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs _
@@ -284,7 +284,7 @@ L1:
         ' 同时检查传进来的节点对应的是驱动器还是参数组，Level(0)是列表、Level(1)是驱动器
         If e.Node.Parent.Parent.Index = 0 Then
             Dim TestResult As DialogResult
-            Dim bStatued As Boolean
+            Dim bOnline As Boolean
             If IsOffline Then
                 TestResult = MessageBox.Show( _
                     "In order to perform this action, the program needs to switch to 【Online】." & vbCrLf & _
@@ -297,8 +297,8 @@ L1:
                 If TestResult = vbYes Then
                     Dialog_CommsSetting.ShowDialog()
                     If Dialog_CommsSetting.DialogResult = DialogResult.OK Then
-                        bStatued = SetOnline(True)
-                        If bStatued = False Then
+                        bOnline = SetOnline(True)
+                        If bOnline = False Then
                             SetOnline(False)
                         Else
                             RefreshValues(True)
@@ -409,7 +409,7 @@ L1:
     Private Sub ToolStripButton_Open_Click( _
             ByVal sender As Object, ByVal e As EventArgs _
         ) Handles ToolStripButton_Open.Click
-        Dim Timer As Boolean = Timer_ReadStatus.Enabled
+        Dim PreviousTimerState As Boolean = Timer_ReadStatus.Enabled
         Timer_ReadStatus.Enabled = False
         Dialog_Download.ListView_Parameters.Items.Clear()
         ' The file picker runs before the dialog is shown, so the dialog opens with the chosen
@@ -417,7 +417,7 @@ L1:
         Dialog_Download.Button_OpenFile_Click(Dialog_Download.Button_OpenFile, New EventArgs())
         Dialog_Download.Text = "Open Parameter File"
         Dialog_Download.ShowDialog()
-        Timer_ReadStatus.Enabled = Timer
+        Timer_ReadStatus.Enabled = PreviousTimerState
     End Sub
     Private Sub ToolStripButton_Comms_Click( _
             ByVal sender As Object, ByVal e As EventArgs _
@@ -428,7 +428,7 @@ L1:
             If Not IsOffline Then SetOnline(True)
         End If
     End Sub
-    Private Sub ToolStripButton_SelectDrive_Click( _
+    Private Sub ToolStripButton_SelectStatusItem_Click( _
             ByVal sender As Object, ByVal e As EventArgs _
         ) Handles ToolStripButton_SelectStatusItem.Click
         ' Stop status checking timer.
@@ -449,16 +449,16 @@ L1:
         ToolStripMenuItem_Online_Click(ToolStripMenuItem_Online, New EventArgs())
     End Sub
 #End Region
-#Region "ShowFuncCodeList(ByVal SelectedDrive As DriveType, ByVal Group As Short, ByVal ForceFlesh As Boolean)"
+#Region "Parameter list"
     Private Sub ShowFuncCodeList( _
-        ByVal SelectedDrive As DriveType, ByVal Group As Short, ByVal ForceFlesh As Boolean _
+        ByVal SelectedDrive As DriveType, ByVal Group As Short, ByVal ForceRefresh As Boolean _
     )
         ' The list is kept only while it shows this group of this drive's own table. Pass
-        ' ForceFlesh as True to rebuild it anyway.
-        If (Group = nFuncCurrentGroup) And (SelectedDrive.Para Is FuncCurrentPara) And (Not ForceFlesh) Then Exit Sub
+        ' ForceRefresh as True to rebuild it anyway.
+        If (Group = nFuncCurrentGroup) And (SelectedDrive.Para Is FuncCurrentPara) And (Not ForceRefresh) Then Exit Sub
         nFuncCurrentGroup = Group
         FuncCurrentPara = SelectedDrive.Para
-        Dim FuncCodeCount As Short, ParaItem As New ListViewItem
+        Dim FuncCodeCount As Short, ParaItem As ListViewItem
         ListView_Parameters.Items.Clear()
         FuncCodeCount = 0
         Do While Not SelectedDrive.Para(Group, FuncCodeCount).Desc = ""
@@ -481,12 +481,12 @@ L1:
                 Case ENUM_RWState.RW_Reserved
                     ParaItem.StateImageIndex = 4
             End Select
-            ListView_Parameters.Items.AddRange(New ListViewItem() {ParaItem})
+            ListView_Parameters.Items.Add(ParaItem)
             FuncCodeCount += 1
         Loop
     End Sub
 
-    Public Sub RefreshValues(ByVal ForceFlesh As Boolean)
+    Public Sub RefreshValues(ByVal ForceRefresh As Boolean)
         ' No running parameters, if no parameters there
         If ListView_Parameters.Items.Count <= 0 Then Exit Sub
         If IsOffline Then
@@ -506,7 +506,7 @@ L1:
                 Exit Sub
             End If
         End If
-        Dim FuncCodeCount As Short, Timer As Boolean = Timer_ReadStatus.Enabled
+        Dim FuncCodeCount As Short, PreviousTimerState As Boolean = Timer_ReadStatus.Enabled
         Timer_ReadStatus.Enabled = False
         Dialog_Progress.ProgressBar.Minimum = 0
         ' Values run from 0 to Count - 1, so the bar stops one step short of Maximum.
@@ -522,20 +522,20 @@ L1:
                 ' Cancelling still falls through to the timer restore below.
                 Exit For
             End If
-            FlushItem(CurrentDrive, FuncCodeCount, ForceFlesh)
+            FlushItem(CurrentDrive, FuncCodeCount, ForceRefresh)
             ' A 30 ms gap is kept between parameter reads.
             DelayMs(30)
         Next
         Dialog_Progress.Close()
-        Timer_ReadStatus.Enabled = Timer
+        Timer_ReadStatus.Enabled = PreviousTimerState
     End Sub
 
-    Private Sub FlushItem(ByVal SelectedDrive As DriveType, ByVal idx As Short, ByVal ForceFlesh As Boolean)
+    Private Sub FlushItem(ByVal SelectedDrive As DriveType, ByVal idx As Short, ByVal ForceRefresh As Boolean)
         Dim GroupIndex As Short, ParaIndex As Short
         If idx > ListView_Parameters.Items.Count Then Exit Sub
-        ' From here on, any runtime error jumps to L0 and is cleared. The row is then left as it
-        ' was and RefreshValues moves on to the next row.
-        On Error GoTo L0
+        ' From here on, any runtime error jumps to ReadFailed and is cleared. The row is then left
+        ' as it was and RefreshValues moves on to the next row.
+        On Error GoTo ReadFailed
         Dim ParaValue As Integer
         Dim ParaCode As String = ListView_Parameters.Items(idx).Text
         DropGroupIndex(ParaCode, GroupIndex, ParaIndex)
@@ -554,8 +554,8 @@ L1:
         ' RTN_NoValue means no value was read. The row then keeps its old text, colour and Tag.
         If ParaValue = RTN_NoValue Then Exit Sub
         ' Tag caches the last raw value shown in this row. An unchanged reading skips the redraw
-        ' unless ForceFlesh is set.
-        If Not ForceFlesh And ListView_Parameters.Items(idx).Tag = ParaValue Then Exit Sub
+        ' unless ForceRefresh is set.
+        If Not ForceRefresh And ListView_Parameters.Items(idx).Tag = ParaValue Then Exit Sub
         ListView_Parameters.Items(idx).Tag = ParaValue
         SelectedDrive.Para(GroupIndex, ParaIndex).MemoryValue = GenValue(GroupIndex, ParaIndex, ParaValue)
         ListView_Parameters.Items(idx).SubItems(2).Text = SelectedDrive.Para(GroupIndex, ParaIndex).MemoryValue
@@ -569,7 +569,7 @@ L1:
         End If
         ListView_Parameters.Items(idx).BackColor = Color.White
         Exit Sub
-L0:
+ReadFailed:
         Err.Clear()
     End Sub
 
@@ -595,7 +595,7 @@ L0:
         If Dialog_Progress.Visible Then Exit Sub
         If ListView_Parameters.Items.Count <= 0 Then Exit Sub
 
-        Dim Group As Short, Idx As Short, bStatued As Boolean, ManualUpdatedRunning As Boolean
+        Dim Group As Short, Idx As Short, bOnline As Boolean, PreviousTimerState As Boolean
         If IsOffline Then
             Dim TestResult = MessageBox.Show( _
                 "In order to perform this action, the program needs to switch to 【Online】." & vbCrLf & _
@@ -615,8 +615,8 @@ L0:
                         .Parity = CurrentParity
                         .StopBits = CurrentStopBits
                     End With
-                    bStatued = SetOnline(True)
-                    If bStatued = False Then
+                    bOnline = SetOnline(True)
+                    If bOnline = False Then
                         SetOnline(False)
                     End If
                 End If
@@ -626,7 +626,7 @@ L0:
         ' the parameter.
         DropGroupIndex(ListView_Parameters.SelectedItems(0).Text, Group, Idx)
         ' Status polling is paused while the edit dialog is open and restored afterwards.
-        ManualUpdatedRunning = Timer_ReadStatus.Enabled : Timer_ReadStatus.Enabled = False
+        PreviousTimerState = Timer_ReadStatus.Enabled : Timer_ReadStatus.Enabled = False
         Dialog_SetValue.ShowDialog()
         If Dialog_SetValue.DialogResult = DialogResult.OK Then
             ' On OK the row is redrawn from CurrentDrive.Para(Group, Idx), so the dialog's result
@@ -640,7 +640,7 @@ L0:
                 End If
             End If
         End If
-        Timer_ReadStatus.Enabled = ManualUpdatedRunning
+        Timer_ReadStatus.Enabled = PreviousTimerState
     End Sub
 #End Region
 End Class

@@ -86,8 +86,8 @@ Partial Public Class Form_Main
 
         ' Remembers whether status polling was running so it can be resumed after the modal
         ' dialog.
-        Dim bTmp As Boolean
-        bTmp = Timer_ReadStatus.Enabled
+        Dim PreviousTimerState As Boolean
+        PreviousTimerState = Timer_ReadStatus.Enabled
         Timer_ReadStatus.Enabled = False
 
         Dialog_Download.ListView_Parameters.Items.Clear()
@@ -97,7 +97,7 @@ Partial Public Class Form_Main
         Dialog_Download.Text = "Open Parameter File"
         Dialog_Download.ShowDialog()
 
-        Timer_ReadStatus.Enabled = bTmp
+        Timer_ReadStatus.Enabled = PreviousTimerState
 
     End Sub
 
