@@ -9,7 +9,6 @@ Public Class Dialog_EditParaFile
     Private P As Short
     Private mMax As Double
     Private mMin As Double
-    Private Unitage As Single
     Private newVal As Double
 #End Region
 
@@ -19,66 +18,66 @@ Public Class Dialog_EditParaFile
     ''' Exponent, so Exponent 100 turns "12.3" into "12.30". Hex pads to the length of DefaultValue,
     ''' so default "0000" turns "a" into "000A".
     ''' </summary>
-    Private Function GetShowStr(ByVal gg As Short, ByVal ii As Short, ByVal vVal As String) As String
-        Dim mVal As Single
-        Dim tempStr As String = ""
-        Dim tempVal As Integer, bb As Integer
+    Private Function GetShowStr(ByVal Group As Short, ByVal Index As Short, ByVal InputText As String) As String
+        Dim DecValue As Single
+        Dim ShowStr As String = ""
+        Dim HexValue As Integer, DigitValue As Integer
 
         Select Case CurrentEditDrive.Para(M, P).Style
             Case ENUM_ParaStyle.ParaStyle_0
-                mVal = CSng(Val(vVal))
+                DecValue = CSng(Val(InputText))
                 Select Case CurrentEditDrive.Para(M, P).Exponent
                     Case 1
-                        tempStr = Format(mVal, "####0")
+                        ShowStr = Format(DecValue, "####0")
                     Case 10
-                        tempStr = Format(mVal, "####0.0")
+                        ShowStr = Format(DecValue, "####0.0")
                     Case 100
-                        tempStr = Format(mVal, "####0.00")
+                        ShowStr = Format(DecValue, "####0.00")
                     Case 1000
-                        tempStr = Format(mVal, "####0.000")
+                        ShowStr = Format(DecValue, "####0.000")
                     Case 10000
-                        tempStr = Format(mVal, "####0.0000")
+                        ShowStr = Format(DecValue, "####0.0000")
                     Case Else
-                        tempStr = vVal
+                        ShowStr = InputText
                 End Select
 
             Case ENUM_ParaStyle.ParaStyle_1       'Hex
                 ' The trailing & makes Val read the hex digits as a Long, so "FFFF" gives 65535
                 ' rather than a negative value.
-                tempVal = CInt(Val("&H" & vVal & "&"))
-                Select Case CShort(Len(CurrentEditDrive.Para(M, P).DefaultValue))
+                HexValue = CInt(Val("&H" & InputText & "&"))
+                Select Case Len(CurrentEditDrive.Para(M, P).DefaultValue)
                     Case 1
-                        tempStr = UCase(tempVal.ToString("X1"))
+                        ShowStr = UCase(HexValue.ToString("X1"))
                     Case 2
-                        tempStr = UCase(tempVal.ToString("X2"))
+                        ShowStr = UCase(HexValue.ToString("X2"))
                     Case 3
-                        tempStr = UCase(tempVal.ToString("X3"))
+                        ShowStr = UCase(HexValue.ToString("X3"))
                     Case 4
-                        tempStr = UCase(tempVal.ToString("X4"))
+                        ShowStr = UCase(HexValue.ToString("X4"))
                 End Select
 
             Case ENUM_ParaStyle.ParaStyle_2       'Bin
                 ' The binary text is read as a decimal digit string and only zero-padded to the
                 ' DefaultValue pattern, so default "000" turns "11" into "011".
-                bb = CInt(Val(vVal))
+                DigitValue = CInt(Val(InputText))
                 Select Case CurrentEditDrive.Para(M, P).DefaultValue
                     Case "0"
-                        tempStr = Format(bb, "0")
+                        ShowStr = Format(DigitValue, "0")
                     Case "00"
-                        tempStr = Format(bb, "00")
+                        ShowStr = Format(DigitValue, "00")
                     Case "000"
-                        tempStr = Format(bb, "000")
+                        ShowStr = Format(DigitValue, "000")
                     Case "0000"
-                        tempStr = Format(bb, "0000")
+                        ShowStr = Format(DigitValue, "0000")
                     Case "00000"
-                        tempStr = Format(bb, "00000")
+                        ShowStr = Format(DigitValue, "00000")
                     Case Else
-                        tempStr = vVal
+                        ShowStr = InputText
                 End Select
             Case Else
-                tempStr = ""
+                ShowStr = ""
         End Select
-        Return tempStr
+        Return ShowStr
     End Function
 
     Private Sub Dialog_EditParaFile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -87,13 +86,13 @@ Public Class Dialog_EditParaFile
     Private Sub Dialog_EditParaFile_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         If isnotFirst Then Exit Sub
         isnotFirst = True
-        Dim tt As Short, ttt As Short
+        Dim RefGroup As Short, RefIndex As Short
 
-        Dim tempstr As String
+        Dim ParaCode As String
         ' Needs an item focused in Dialog_Download's parameter list; M and P are taken from its
         ' text.
-        tempstr = Trim(Dialog_Download.ListView_Parameters.FocusedItem.Text)    'the para num selected
-        DropGroupIndex(tempstr, M, P)                                           'Get the M,P index
+        ParaCode = Trim(Dialog_Download.ListView_Parameters.FocusedItem.Text)    'the para num selected
+        DropGroupIndex(ParaCode, M, P)                                           'Get the M,P index
 
         GroupBox_SetValue.Text = CurrentEditDrive.Para(M, P).ParaName
         Label_Desc.Text = CurrentEditDrive.Para(M, P).Desc
@@ -102,8 +101,6 @@ Public Class Dialog_EditParaFile
         Label_Common.Text = CurrentEditDrive.Para(M, P).Common
         ' The check box shows the shared WriteToRAM inverted, and OK writes the choice back.
         CheckBox_EEPROM.Checked = Not WriteToRAM
-
-        Dim tempus As String = CurrentEditDrive.Para(M, P).Common
 
         If CurrentEditDrive.Para(M, P).CanWrite = ENUM_RWState.RW_Reserved Then
             Me.Text = "Read-Only"
@@ -119,16 +116,16 @@ Public Class Dialog_EditParaFile
         If Microsoft.VisualBasic.Left(Trim(CurrentEditDrive.Para(M, P).Min), 1) = "P" Then
             ' A bound that starts with "P" names another parameter, and that parameter's current
             ' MemoryValue becomes the bound.
-            DropGroupIndex(Trim(CurrentEditDrive.Para(M, P).Min), tt, ttt)
-            TextBox_Min.Text = CurrentEditDrive.Para(tt, ttt).MemoryValue
+            DropGroupIndex(Trim(CurrentEditDrive.Para(M, P).Min), RefGroup, RefIndex)
+            TextBox_Min.Text = CurrentEditDrive.Para(RefGroup, RefIndex).MemoryValue
         Else
             TextBox_Min.Text = CurrentEditDrive.Para(M, P).Min
         End If
 
         '*******************Maximum value********************
         If Microsoft.VisualBasic.Left(Trim(CurrentEditDrive.Para(M, P).Max), 1) = "P" Then
-            DropGroupIndex(Trim(CurrentEditDrive.Para(M, P).Max), tt, ttt)
-            TextBox_Max.Text = CurrentEditDrive.Para(tt, ttt).MemoryValue
+            DropGroupIndex(Trim(CurrentEditDrive.Para(M, P).Max), RefGroup, RefIndex)
+            TextBox_Max.Text = CurrentEditDrive.Para(RefGroup, RefIndex).MemoryValue
         Else
             ' These two parameters share a total of 100. Each one's maximum is 100 minus the
             ' other's value, so 30.0 in one allows at most 70.0 in the other.
@@ -211,13 +208,13 @@ Public Class Dialog_EditParaFile
             End If
         End If
 
-        Dim tempStr As String
-        tempStr = GetShowStr(M, P, Trim(TextBox_CurrentValue.Text))
+        Dim wValue As String
+        wValue = GetShowStr(M, P, Trim(TextBox_CurrentValue.Text))
 
         ' Read-only parameters are never written, even though OK still succeeds.
         If Not CurrentEditDrive.Para(M, P).CanWrite = ENUM_RWState.RW_Reserved Then
             If TextBox_CurrentValue.Text <> "" Then
-                CurrentEditDrive.Para(M, P).MemoryValue = tempStr
+                CurrentEditDrive.Para(M, P).MemoryValue = wValue
             End If
         End If
 

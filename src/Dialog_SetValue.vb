@@ -3,72 +3,71 @@ Public Class Dialog_SetValue
     Private isnotFirst As Boolean
     Dim M As Short, P As Short
     Private mMax, mMin As Double
-    Private Unitage As Single
     Private newVal As Double
 
-    Private Function GetShowStr(ByVal gg As Short, ByVal ii As Short, ByVal vVal As String) As String
-        Dim tt As String = ""
-        Dim vvv As Single
-        Dim iii As Integer
-        Dim jjj As Integer
+    Private Function GetShowStr(ByVal Group As Short, ByVal Index As Short, ByVal InputText As String) As String
+        Dim ShowStr As String = ""
+        Dim DecValue As Single
+        Dim HexValue As Integer
+        Dim DigitValue As Integer
         Select Case CurrentDrive.Para(M, P).Style
             '0:DEC; 1:Hex; 2:BIN
             Case ENUM_ParaStyle.ParaStyle_0
-                vvv = Val(vVal)
+                DecValue = Val(InputText)
                 ' Exponent sets the number of decimals. For example, with 100, an input of 12.3 is
                 ' shown as "12.30".
                 Select Case CurrentDrive.Para(M, P).Exponent
                     Case 1
-                        tt = Format(vvv, "####0")
+                        ShowStr = Format(DecValue, "####0")
                     Case 10
-                        tt = Format(vvv, "####0.0")
+                        ShowStr = Format(DecValue, "####0.0")
                     Case 100
-                        tt = Format(vvv, "####0.00")
+                        ShowStr = Format(DecValue, "####0.00")
                     Case 1000
-                        tt = Format(vvv, "####0.000")
+                        ShowStr = Format(DecValue, "####0.000")
                     Case 10000
-                        tt = Format(vvv, "####0.0000")
+                        ShowStr = Format(DecValue, "####0.0000")
                     Case Else
-                        tt = vVal
+                        ShowStr = InputText
                 End Select
             Case ENUM_ParaStyle.ParaStyle_1
                 ' The trailing "&" makes Val parse the text as a Long hex literal, so "ff" gives
                 ' 255.
-                iii = Val("&H" & vVal & "&")
+                HexValue = Val("&H" & InputText & "&")
                 ' The hex width follows the length of the default string. With default "00FF", the
                 ' input "a" becomes "000A". Other lengths return "".
                 Select Case Len(CurrentDrive.Para(M, P).DefaultValue)
                     Case 1
-                        tt = UCase(iii.ToString("X1"))
+                        ShowStr = UCase(HexValue.ToString("X1"))
                     Case 2
-                        tt = UCase(iii.ToString("X2"))
+                        ShowStr = UCase(HexValue.ToString("X2"))
                     Case 3
-                        tt = UCase(iii.ToString("X3"))
+                        ShowStr = UCase(HexValue.ToString("X3"))
                     Case 4
-                        tt = UCase(iii.ToString("X4"))
+                        ShowStr = UCase(HexValue.ToString("X4"))
                 End Select
             Case ENUM_ParaStyle.ParaStyle_2
-                jjj = Val(vVal)
+                DigitValue = Val(InputText)
                 ' The default's zero pattern sets the padding. With default "000", the input "5"
                 ' becomes "005".
                 Select Case CurrentDrive.Para(M, P).DefaultValue
                     Case "0"
-                        tt = Format(jjj, "0")
+                        ShowStr = Format(DigitValue, "0")
                     Case "00"
-                        tt = Format(jjj, "00")
+                        ShowStr = Format(DigitValue, "00")
                     Case "000"
-                        tt = Format(jjj, "000")
+                        ShowStr = Format(DigitValue, "000")
                     Case "0000"
-                        tt = Format(jjj, "0000")
+                        ShowStr = Format(DigitValue, "0000")
                     Case "00000"
-                        tt = Format(jjj, "00000")
+                        ShowStr = Format(DigitValue, "00000")
                     Case Else
-                        tt = vVal
+                        ShowStr = InputText
                 End Select
             Case Else
-                tt = ""
+                ShowStr = ""
         End Select
-        Return (tt)
+        Return ShowStr
     End Function
 
     Private Sub Dialog_SetValue_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -91,12 +90,12 @@ Public Class Dialog_SetValue
         If isnotFirst Then Exit Sub
         isnotFirst = True
         '传递过来的参数反算成组、序值
-        Dim gg, ii As Short
-        Dim tempMem As Integer
-        Dim sTemp As String
+        Dim RefGroup, RefIndex As Short
+        Dim RefValue As Integer
+        Dim ParaCode As String
         ' This assumes the main list has a focused parameter row when the dialog opens.
-        sTemp = Trim(Form_Main.ListView_Parameters.FocusedItem.Text)
-        DropGroupIndex(sTemp, M, P)
+        ParaCode = Trim(Form_Main.ListView_Parameters.FocusedItem.Text)
+        DropGroupIndex(ParaCode, M, P)
         GroupBox_SetValue.Text = CurrentDrive.Para(M, P).ParaName
         Label_Desc.Text = CurrentDrive.Para(M, P).Desc
         TextBox_CurrentValue.Text = CurrentDrive.Para(M, P).MemoryValue
@@ -127,34 +126,34 @@ Public Class Dialog_SetValue
 
         '绘制范围和默认值
         If Microsoft.VisualBasic.Left(Trim(CurrentDrive.Para(M, P).Min), 1) = "P" Then
-            DropGroupIndex(Trim(CurrentDrive.Para(M, P).Min), gg, ii)
+            DropGroupIndex(Trim(CurrentDrive.Para(M, P).Min), RefGroup, RefIndex)
             ' Only values up to 65535 are shown. Anything larger is treated as a failed read, as
             ' the error check after the write does, and leaves the box unchanged.
-            tempMem = ReadDriveFunc(CurrentDrive.Address, gg + 240, (ii))
-            If tempMem <= 65535 Then
-                TextBox_Min.Text = GenValue(gg, ii, tempMem)
+            RefValue = ReadDriveFunc(CurrentDrive.Address, RefGroup + 240, RefIndex)
+            If RefValue <= 65535 Then
+                TextBox_Min.Text = GenValue(RefGroup, RefIndex, RefValue)
             End If
         Else
             TextBox_Min.Text = CurrentDrive.Para(M, P).Min
         End If
         If Microsoft.VisualBasic.Left(Trim(CurrentDrive.Para(M, P).Max), 1) = "P" Then
-            DropGroupIndex(Trim(CurrentDrive.Para(M, P).Max), gg, ii)
-            tempMem = ReadDriveFunc(CurrentDrive.Address, gg + 240, (ii))
-            If tempMem <= 65535 Then
-                TextBox_Max.Text = GenValue(gg, ii, tempMem)
+            DropGroupIndex(Trim(CurrentDrive.Para(M, P).Max), RefGroup, RefIndex)
+            RefValue = ReadDriveFunc(CurrentDrive.Address, RefGroup + 240, RefIndex)
+            If RefValue <= 65535 Then
+                TextBox_Max.Text = GenValue(RefGroup, RefIndex, RefValue)
             End If
         Else '特殊情况的处理
             ' Parameters 6-08 and 6-09 share a total of 1000, so each one's maximum is 1000 minus
             ' the other. For example, if the other reads 300, the maximum is 700.
             If M = 6 And P = 8 Then
-                tempMem = ReadDriveFunc(CurrentDrive.Address, 246, 9)
-                If tempMem <= 65535 Then
-                    TextBox_Max.Text = GenValue(6, 8, 1000 - tempMem)
+                RefValue = ReadDriveFunc(CurrentDrive.Address, 246, 9)
+                If RefValue <= 65535 Then
+                    TextBox_Max.Text = GenValue(6, 8, 1000 - RefValue)
                 End If
             ElseIf M = 6 And P = 9 Then
-                tempMem = ReadDriveFunc(CurrentDrive.Address, 246, 8)
-                If tempMem <= 65535 Then
-                    TextBox_Max.Text = GenValue(6, 8, 1000 - tempMem)
+                RefValue = ReadDriveFunc(CurrentDrive.Address, 246, 8)
+                If RefValue <= 65535 Then
+                    TextBox_Max.Text = GenValue(6, 8, 1000 - RefValue)
                 End If
             Else
                 TextBox_Max.Text = CurrentDrive.Para(M, P).Max
@@ -164,15 +163,15 @@ Public Class Dialog_SetValue
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        Dim aCharge As String, wValue As String
-        Dim k As Short, err As Integer
+        Dim sChar As String, wValue As String
+        Dim k As Short, RtrnCode As Integer
 
         Select Case CurrentDrive.Para(M, P).Style
             '0:DEC; 1:Hex; 2:BIN
             Case ENUM_ParaStyle.ParaStyle_0
                 For k = 1 To Len(Me.TextBox_CurrentValue.Text)
-                    aCharge = Mid(Me.TextBox_CurrentValue.Text, k, 1)
-                    If ((Asc(aCharge) > 57 Or Asc(aCharge) < 48) And aCharge <> "." And aCharge <> "-") Then
+                    sChar = Mid(Me.TextBox_CurrentValue.Text, k, 1)
+                    If ((Asc(sChar) > 57 Or Asc(sChar) < 48) And sChar <> "." And sChar <> "-") Then
                         MessageBox.Show("You should enter point,minus or arabic numerals 0～9!", "Invalid Character", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                         TextBox_CurrentValue.Focus()
                         TextBox_CurrentValue.SelectAll()
@@ -181,8 +180,8 @@ Public Class Dialog_SetValue
                 Next
             Case ENUM_ParaStyle.ParaStyle_1
                 For k = 1 To Len(TextBox_CurrentValue.Text)
-                    aCharge = Mid(TextBox_CurrentValue.Text, k, 1)
-                    If Not ((Asc(aCharge) <= 57 And Asc(aCharge) >= 48) Or (Asc(aCharge) <= 70 And Asc(aCharge) >= 65) Or (Asc(aCharge) <= 102 And Asc(aCharge) >= 97)) Then
+                    sChar = Mid(TextBox_CurrentValue.Text, k, 1)
+                    If Not ((Asc(sChar) <= 57 And Asc(sChar) >= 48) Or (Asc(sChar) <= 70 And Asc(sChar) >= 65) Or (Asc(sChar) <= 102 And Asc(sChar) >= 97)) Then
                         MessageBox.Show("You should enter arabic numerals 0～9, capital A～F or lowercase a～f!", "Invalid Character", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                         TextBox_CurrentValue.Focus()
                         TextBox_CurrentValue.SelectAll()
@@ -191,8 +190,8 @@ Public Class Dialog_SetValue
                 Next
             Case ENUM_ParaStyle.ParaStyle_2
                 For k = 1 To Len(Me.TextBox_CurrentValue.Text)
-                    aCharge = Mid(Me.TextBox_CurrentValue.Text, k, 1)
-                    If (Asc(aCharge) > 57 Or Asc(aCharge) < 48) Then
+                    sChar = Mid(Me.TextBox_CurrentValue.Text, k, 1)
+                    If (Asc(sChar) > 57 Or Asc(sChar) < 48) Then
                         MessageBox.Show("You should enter arabic numerals 0～9!", "Invalid Character", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                         TextBox_CurrentValue.Focus()
                         TextBox_CurrentValue.SelectAll()
@@ -228,9 +227,9 @@ Public Class Dialog_SetValue
                 ' the result of the write.
                 Form_Main.ListView_Parameters.FocusedItem.SubItems(2).Text = wValue
                 Form_Main.ListView_Parameters.FocusedItem.Tag = wValue    'FocusedRow
-                err = WriteFuncToINV(CurrentDrive, M, P, wValue)
+                RtrnCode = WriteFuncToINV(CurrentDrive, M, P, wValue)
                 ' A result above 16 bits is an error code, and it is passed to InfoTip.
-                If err > &HFFFF& Then InfoTip(err)
+                If RtrnCode > &HFFFF& Then InfoTip(RtrnCode)
             End If
         End If
         Me.DialogResult = DialogResult.OK
