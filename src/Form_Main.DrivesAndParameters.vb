@@ -14,8 +14,8 @@ Partial Public Class Form_Main
         Dim StatusVal            As String
         Dim TestResult           As DialogResult
         Dim NewDrive             As DriveType = Nothing
-        Dim KE300Paras(255, 100) As Parameter
-        Dim DriveStatus(39)      As Parameter
+        Dim KE300Paras(,)        As Parameter
+        Dim DriveStatus()        As Parameter
         Dim FuncGroupIndex       As Short
         Dim FuncGroupCode        As String
         ' 在线操作
